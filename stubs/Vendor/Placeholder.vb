@@ -1,0 +1,2 @@
+Namespace Stubs
+End Namespace
