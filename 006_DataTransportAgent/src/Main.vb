@@ -17,7 +17,7 @@ Partial Public Module Main
   Private FrmTrace As New TraceForm
   Private FrmSynchs As ViewSynchsForm
   Private LastPopupHTML As String = ""
-  Private FrmPopup As New PopupForm2
+  Private FrmPopup As New PopupForm
   Private _CurrentSynchs As New ArrayList
   Public Settings As New LocalSettings
   Public FileTrace As SydaRa.IO.Trace.HTMLTraceListener
@@ -232,8 +232,8 @@ Partial Public Module Main
       Dim DIs As DirectoryInfo() = ValidExtraSynchs.ToArray(GetType(DirectoryInfo))
       Synchs.AddRange(SynchronizeBase.LoadExistingSynchsFromDisk(CurrentSkin, DIs))
     End If
-    Dim SC As New SynchronizeBase.SynchronizeComparer
-    SC.SortType = SynchronizeBase.SynchronizeComparer.SortTypes.PropertySort
+    Dim SC As New SynchronizeBase.SynchronizeComparer("")
+    SC.SortType = SynchronizeBase.SynchronizeComparer.SortTypes.DisplayOrder
     ' This sort order is the order in which synchs run in each pass.
     Synchs.Sort(SC)
     Trace.WriteLine("Loading configured synchronizations")
@@ -608,8 +608,8 @@ Partial Public Module Main
           Synch.ForceSynch = True
         End If
       Next
-      Dim SC As New SynchronizeBase.SynchronizeComparer
-      SC.SortType = SynchronizeBase.SynchronizeComparer.SortTypes.PropertySort
+      Dim SC As New SynchronizeBase.SynchronizeComparer("")
+      SC.SortType = SynchronizeBase.SynchronizeComparer.SortTypes.DisplayOrder
       ' Sorted before every pass, so the run order follows the comparer even after synchs are
       ' imported.
       CurrentSynchs("synch timer elapsed - sort").Sort(SC)

@@ -807,7 +807,7 @@ Public Class ViewSynchsForm
             Next
             ' Transports run in the display order of the group currently shown.
             Dim SortColumn As New SynchronizeBase.SynchronizeComparer(Me.GetCurrentGroupName)
-            SortColumn.SortType = SynchronizeBase.SynchronizeComparer.SortTypes.Order
+            SortColumn.SortType = SynchronizeBase.SynchronizeComparer.SortTypes.DisplayOrder
             CurrentSynchs("run now - sort").Sort(SortColumn)
 
             SynchronizeSystem(True)
@@ -882,7 +882,7 @@ Public Class ViewSynchsForm
             Next
 
             Dim SortColumn As New SynchronizeBase.SynchronizeComparer(Me.GetCurrentGroupName)
-            SortColumn.SortType = SynchronizeBase.SynchronizeComparer.SortTypes.Order
+            SortColumn.SortType = SynchronizeBase.SynchronizeComparer.SortTypes.DisplayOrder
             CurrentSynchs("btnsynch_click - sort").Sort(SortColumn)
 
             SynchronizeSystem(True)
@@ -972,6 +972,54 @@ Public Class ViewSynchsForm
         End Try
     End Sub
 
+
+    ''' <summary>
+    ''' Copies the selected transport as a new one, under the same licence checks as a new item.
+    ''' The copy is read back from the saved file rather than cloned in memory, so it shares
+    ''' neither the original's event handlers nor its open mapping database.
+    ''' </summary>
+    Private Sub MICopySynch_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        If Me.LstSynchs.SelectedItems.Count <> 1 Then Exit Sub
+        If Not AlertSystemWorkingMsg() Then Exit Sub
+        Dim Synch As SynchronizeBase = Me.LstSynchs.SelectedItems(0).Tag
+        If Not CurrentSkin.CanCreateSynch(Synch.GetType) Then
+            If MsgBox("The Data Transport Agent engine offers an unlimited range of options for registered users.  To find out more about registering or to check our free template library, please visit http://www.vendor.example" & vbCrLf & vbCrLf & "Would you like to check the website now?", MsgBoxStyle.YesNo, ApplicationName) = MsgBoxResult.Yes Then
+                System.Diagnostics.Process.Start("http://www.vendor.example/datatransportagent")
+            End If
+            Exit Sub
+        End If
+        Dim ItemCount As Integer = 0
+        For Each Synchronizer As SynchronizeBase In CurrentSynchs("copy synch")
+            If Synchronizer.GetType Is Synch.GetType Then ItemCount += 1
+        Next
+        Dim MaxAllowed As Integer = CurrentSkin.GetMaximumSynchsForType(Synch.GetType)
+        If ItemCount >= MaxAllowed Then
+            If MsgBox("Congratulations, you have created the maximum number of items (" & MaxAllowed & ") available for this licence.  To find out more about registering or to check our free template library, please visit http://www.vendor.example" & vbCrLf & vbCrLf & "Would you like to check the website now?", MsgBoxStyle.YesNo, ApplicationName) = MsgBoxResult.Yes Then
+                System.Diagnostics.Process.Start("http://www.vendor.example/datatransportagent")
+            End If
+            Exit Sub
+        End If
+
+        Try
+            Cursor.Current = Cursors.WaitCursor
+            SynchTimer.Stop()
+            Dim NewSynch As SynchronizeBase = SynchronizeBase.LoadSynchFromDisk(Synch.StoragePathOnDisk)
+            ' A new creation time gives the copy its own GUID and folder under Synchs.
+            NewSynch.ResetProperties()
+            NewSynch.Name = "Copy of " & Synch.Name
+            NewSynch.DisplayOrder("") = SynchronizeBase.GetMaximumDisplayOrder(CurrentSynchs("copy synch - order"), "") + 1
+            NewSynch.SaveToDisk()
+            NewSynch.Initialize()
+            AddSynch(NewSynch, "copy synch - add")
+            Me.CreateListItem(NewSynch)
+        Catch ex As Exception
+            MsgBox("The item could not be copied (" & ex.Message & ")", MsgBoxStyle.OkOnly, ApplicationName)
+            Trace.WriteLine(ex.ToString, "error")
+        Finally
+            Cursor.Current = Cursors.Default
+            SynchTimer.Start()
+        End Try
+    End Sub
 
 #End Region
 
