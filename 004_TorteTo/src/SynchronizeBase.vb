@@ -545,8 +545,11 @@ Public MustInherit Class SynchronizeBase
         Dim Ret As New ArrayList
 
         Dim D As New IO.DirectoryInfo(IO.Path.GetDirectoryName(Application.ExecutablePath))
+        ' The service types of TorteTo itself are searched as well as those of the synch libraries.
+        Dim Libraries As New ArrayList(D.GetFiles("*SynchLibrary.dll"))
+        Libraries.Add(New IO.FileInfo(GetType(SynchronizeBase).Assembly.Location))
 
-        For Each F As IO.FileInfo In D.GetFiles("*SynchLibrary.dll")
+        For Each F As IO.FileInfo In Libraries
             Dim LibName As String = IO.Path.GetFileNameWithoutExtension(F.Name)
             Dim A As [Assembly] = System.Reflection.Assembly.Load(LibName)
             For Each T As Type In A.GetTypes

@@ -37,7 +37,7 @@ Namespace TransferInterface.ServiceTypes
 		''' </summary>
 		Public Sub Initialize(ByVal Synch As TorteTo.SynchronizeBase) Implements TorteTo.TransferInterface.Core.IDBSynchServer.Initialize
             Try
-                With CType(Synch, TorteTo.IHttpSynchServerUser)
+                With CType(Synch, TorteTo.TransferInterface.IHttpSynchServerUser)
                     Dim WebServiceURL As String = .WebServiceURL
                     Dim WebServiceUserID As String = .WebServiceUserID
                     Dim WebServicePassword As String = .WebServicePassword

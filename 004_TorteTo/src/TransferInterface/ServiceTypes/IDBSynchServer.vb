@@ -1,6 +1,6 @@
 Imports SydaRaDBSynchInterface.DBSynchServer
 Imports SydaRa
-Namespace TransferInterface.ServiceTypes
+Namespace TransferInterface.Core
 Public Interface IDBSynchServer
 
 
@@ -18,5 +18,13 @@ Public Interface IDBSynchServer
     ''' </summary>
     ReadOnly Property AppliesToServerUserInterface() As String
     Sub Dispose()
+End Interface
+End Namespace
+Namespace TransferInterface.ServiceTypes
+''' <summary>
+''' The name that the callers use; the service types implement its members as Core.IDBSynchServer.
+''' </summary>
+Public Interface IDBSynchServer
+    Inherits Core.IDBSynchServer
 End Interface
 End Namespace

@@ -35,7 +35,7 @@ Namespace TransferInterface.ServiceTypes
 		''' </summary>
 		Public Sub Initialize(ByVal Synch As TorteTo.SynchronizeBase) Implements TorteTo.TransferInterface.Core.IDBSynchServer.Initialize
 			Try
-				With CType(Synch, TorteTo.IHttpSynchServerUser)
+				With CType(Synch, TorteTo.TransferInterface.IHttpSynchServerUser)
                     URL = .WebServiceURL
                     UserID = .WebServiceUserID
                     Password = .WebServicePassword

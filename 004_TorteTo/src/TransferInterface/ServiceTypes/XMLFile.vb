@@ -35,7 +35,7 @@ Namespace TransferInterface.ServiceTypes
 
         Public Sub Initialize(ByVal Synch As TorteTo.SynchronizeBase) Implements TorteTo.TransferInterface.Core.IDBSynchServer.Initialize
             ' Throws InvalidCastException when Synch does not implement IFtpServerUser.
-            FTP = FTPLibrary.CreateFTPConnection(CType(Synch, TorteTo.IFtpServerUser))
+            FTP = FTPLibrary.CreateFTPConnection(CType(Synch, TorteTo.TransferInterface.IFtpServerUser))
         End Sub
 
         ''' <summary>

@@ -33,7 +33,7 @@ Namespace TransferInterface.ServiceTypes
         Public Sub Initialize(ByVal Synch As TorteTo.SynchronizeBase) Implements TorteTo.TransferInterface.Core.IDBSynchServer.Initialize
             ' The path is read once here, so changed settings only take effect after a new
             ' Initialize.
-            DestinationDirectory = CType(Synch, TorteTo.IFileServerUser).SaveToDirectory
+            DestinationDirectory = CType(Synch, TorteTo.TransferInterface.IFileServerUser).SaveToDirectory
         End Sub
 
 

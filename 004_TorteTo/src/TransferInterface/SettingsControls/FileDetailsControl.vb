@@ -15,7 +15,7 @@ Namespace TransferInterface.SettingsControls
 		''' </summary>
 		Public Overrides Sub BindData(ByVal Synch As SynchronizeBase)
 			If Not Synch.GetType.GetInterface(GetType(IFileServerUser).ToString) Is Nothing Then
-				With CType(Synch, TorteTo.IFileServerUser)
+				With CType(Synch, TorteTo.TransferInterface.IFileServerUser)
 					TxtDirectory.Text = .SaveToDirectory
 				End With
 			End If
@@ -28,7 +28,7 @@ Namespace TransferInterface.SettingsControls
 		Public Overrides Sub Save(ByRef Synch As SynchronizeBase)
 			If Not Synch.GetType.GetInterface(GetType(IFileServerUser).ToString) Is Nothing Then
 				Dim ErrorMessage As New SydaRa.Text.StringBuilder(vbCrLf, 100, True)
-				With CType(Synch, TorteTo.IFileServerUser)
+				With CType(Synch, TorteTo.TransferInterface.IFileServerUser)
 
 					.SaveToDirectory = TxtDirectory.Text
 					If .SaveToDirectory = "" Then

@@ -17,11 +17,11 @@ Partial Class TransferDetailsControl
 
     Friend WithEvents Label1 As System.Windows.Forms.Label
     Friend WithEvents DrpServerType As System.Windows.Forms.ComboBox
-    Friend WithEvents FTPDetails As TorteTo.FTPDetailsControl
-    Friend WithEvents HttpDetails As TorteTo.HttpDetailsControl
+    Friend WithEvents FTPDetails As TorteTo.TransferInterface.SettingsControls.FTPDetailsControl
+    Friend WithEvents HttpDetails As TorteTo.TransferInterface.SettingsControls.HttpDetailsControl
     Friend WithEvents TxtBatchSize As System.Windows.Forms.TextBox
     Friend WithEvents Label2 As System.Windows.Forms.Label
-    Friend WithEvents FileDetails As TorteTo.FileDetailsControl
+    Friend WithEvents FileDetails As TorteTo.TransferInterface.SettingsControls.FileDetailsControl
     'Required by the Windows Form Designer
     Private components As System.ComponentModel.IContainer
 
@@ -32,11 +32,11 @@ Partial Class TransferDetailsControl
     Private Sub InitializeComponent()
         Me.Label1 = New System.Windows.Forms.Label
         Me.DrpServerType = New System.Windows.Forms.ComboBox
-        Me.FTPDetails = New TorteTo.FTPDetailsControl
-        Me.HttpDetails = New TorteTo.HttpDetailsControl
+        Me.FTPDetails = New TorteTo.TransferInterface.SettingsControls.FTPDetailsControl
+        Me.HttpDetails = New TorteTo.TransferInterface.SettingsControls.HttpDetailsControl
         Me.TxtBatchSize = New System.Windows.Forms.TextBox
         Me.Label2 = New System.Windows.Forms.Label
-        Me.FileDetails = New TorteTo.FileDetailsControl
+        Me.FileDetails = New TorteTo.TransferInterface.SettingsControls.FileDetailsControl
         Me.SuspendLayout()
         '
         'Label1
