@@ -13,13 +13,13 @@ Namespace SydaRa.Objects
             Dim Root As XmlElement = Doc.CreateElement(RootName)
             Doc.AppendChild(Root)
             Root.AppendChild(Doc.ImportNode(Serialize(Obj), True))
-            Dim Folder As String = IO.Path.GetDirectoryName(IO.Path.GetFullPath(Path))
-            If Not IO.Directory.Exists(Folder) Then IO.Directory.CreateDirectory(Folder)
+            Dim Folder As String = System.IO.Path.GetDirectoryName(System.IO.Path.GetFullPath(Path))
+            If Not System.IO.Directory.Exists(Folder) Then System.IO.Directory.CreateDirectory(Folder)
             Doc.Save(Path)
         End Sub
 
         Public Shared Function LoadObjectFromDisk(T As Type, Path As String, RootName As String) As Object
-            Dim Xml As String = IO.File.ReadAllText(Path)
+            Dim Xml As String = System.IO.File.ReadAllText(Path)
             If Not Xml.TrimStart().StartsWith("<") Then Xml = New Encryption.ASCII().Decrypt(Xml)
             Dim Doc As New XmlDocument
             Doc.LoadXml(Xml)
@@ -45,7 +45,7 @@ Namespace SydaRa.Objects
 
         Public Shared Function BitmapToString(Img As Drawing.Image) As String
             If Img Is Nothing Then Return ""
-            Using M As New IO.MemoryStream
+            Using M As New System.IO.MemoryStream
                 Img.Save(M, Drawing.Imaging.ImageFormat.Png)
                 Return Convert.ToBase64String(M.ToArray)
             End Using
@@ -53,7 +53,7 @@ Namespace SydaRa.Objects
 
         Public Shared Function StringToBitmap(Value As String) As Drawing.Image
             If String.IsNullOrEmpty(Value) Then Return Nothing
-            Return New Drawing.Bitmap(New IO.MemoryStream(Convert.FromBase64String(Value)))
+            Return New Drawing.Bitmap(New System.IO.MemoryStream(Convert.FromBase64String(Value)))
         End Function
     End Class
 
