@@ -1,2 +1,0 @@
-Namespace Stubs
-End Namespace
