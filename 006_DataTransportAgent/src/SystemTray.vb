@@ -66,15 +66,15 @@ Public Class SystemTray
     <STAThread()>
     Public Shared Sub Main()
         Dim NewSystemTray As New SystemTray
-        ' Main reports the error state and the busy state back to the tray through these
-        ' delegates.
-        DataTransportAgent.Main.SystemTrayErrorLoggedMarshaller = AddressOf NewSystemTray.OnErrorLogged
+        ' Main reports the busy state back to the tray through these delegates, and the error
+        ' state once the tray's menu exists (an error traced before it would find no menu).
         DataTransportAgent.Main.SystemTrayWorkingMarshaller = AddressOf NewSystemTray.SystemWorking
         ' When initialisation fails, Main returns before any tray icon is created, so the
         ' process ends without showing anything.
         If Not DataTransportAgent.Main.Initialise Then Exit Sub
 
         NewSystemTray.InitialiseSystemTray()
+        DataTransportAgent.Main.SystemTrayErrorLoggedMarshaller = AddressOf NewSystemTray.OnErrorLogged
         Try
             ' ApplicationName may throw, so a fixed name is used as the fallback tooltip.
             NewSystemTray.NotifyIcon1.Text = DataTransportAgent.Main.ApplicationName
