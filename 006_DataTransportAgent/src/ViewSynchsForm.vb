@@ -1068,10 +1068,7 @@ Public Class ViewSynchsForm
             If LstSynchs.Items.Count <= 1 Then Return
 
             ' decrement the order index for the selected item and increment the order index for the item above
-            If Me.SwapSynchListItems(SelectedIndex - 1, SelectedIndex) Then
-                ' renormalize list to ensure equal indexes work correctly
-                Me.SwapSynchListItems(SelectedIndex - 1, SelectedIndex)
-            End If
+            Me.SwapSynchListItems(SelectedIndex - 1, SelectedIndex)
 
         Catch ex As Exception
         End Try
@@ -1086,10 +1083,7 @@ Public Class ViewSynchsForm
             If LstSynchs.Items.Count <= 1 Then Return
 
             ' increment the order index for the selected item and decrement the order index for the item below
-            If Me.SwapSynchListItems(SelectedIndex, SelectedIndex + 1) Then
-                ' renormalize list to ensure equal indexes work correctly
-                Me.SwapSynchListItems(SelectedIndex, SelectedIndex + 1)
-            End If
+            Me.SwapSynchListItems(SelectedIndex, SelectedIndex + 1)
 
         Catch ex As Exception
         End Try

@@ -227,15 +227,16 @@ Public Class ConsoleTests
     <Fact>
     Public Sub ClearTransportLogSendsUnchangedFilesAgain()
         Dim A As SynchronizeFiles = AddTransport("First")
+        Dim Target As String = Path.Combine(A.DestinationDirectory, "a.txt")
         Dim F As ViewSynchsForm = OpenConsole()
         SelectOnly(F, A)
         RunAndWait(Sub() Click(F, "MIRunNow"))
-        File.Delete(Path.Combine(A.DestinationDirectory, "a.txt"))
+        File.WriteAllText(Target, "changed at the destination")
         RunAndWait(Sub() Click(F, "MIRunNow"))
-        Assert.False(Copied(A))
+        Assert.Equal("changed at the destination", File.ReadAllText(Target))
         Click(F, "MIClearCache")
         RunAndWait(Sub() Click(F, "MIRunNow"))
-        Assert.True(Copied(A))
+        Assert.Equal("First", File.ReadAllText(Target))
     End Sub
 
     <Fact>
@@ -243,8 +244,8 @@ Public Class ConsoleTests
         Dim A As SynchronizeFiles = AddTransport("First")
         Dim F As ViewSynchsForm = OpenConsole()
         SelectOnly(F, A)
-        Dim Menu As ContextMenu = Member(Of ContextMenu)(F, "CMSynchs")
-        GetType(Menu).GetMethod("OnPopup", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public).Invoke(Menu, {EventArgs.Empty})
+        Dim Items As ContextMenu = Member(Of ContextMenu)(F, "CMSynchs")
+        GetType(ContextMenu).GetMethod("OnPopup", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public).Invoke(Items, {EventArgs.Empty})
         Assert.True(Member(Of MenuItem)(F, "MIPreviewItem").Enabled)
         Dim Dialog As String = ""
         WithDialogs(Sub() Click(F, "MIPreviewItem"), Sub(D)
