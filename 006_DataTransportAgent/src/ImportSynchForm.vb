@@ -42,8 +42,9 @@ Public Class ImportSynchForm
 
         Try
             ' Export places the file as a file-drop list.
-            If Clipboard.ContainsFileDropList() Then
-                For Each F As String In Clipboard.GetFileDropList()
+            Dim Files As String() = TryCast(Clipboard.GetData(DataFormats.FileDrop), String())
+            If Files IsNot Nothing Then
+                For Each F As String In Files
                     If F.ToLower.EndsWith(".dta") Then
                         TxtFile.Text = F
                         Exit For

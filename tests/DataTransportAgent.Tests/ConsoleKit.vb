@@ -66,7 +66,10 @@ Friend Module ConsoleKit
                                          Handled.Add(F)
                                          Seen.Add(F.Text & "|" & BoxText(F))
                                          Index += 1
-                                         If Index <= Handlers.Length Then Handlers(Index - 1)(F) Else F.Close()
+                                         ' Posted, so that the tick ends first: Mono fires no tick while one runs,
+                                         ' and a handler may open a dialog of its own.
+                                         Dim Handler As Action(Of Form) = If(Index <= Handlers.Length, Handlers(Index - 1), Sub(D) D.Close())
+                                         F.BeginInvoke(New Action(Sub() Handler(F)))
                                          Exit For
                                      End If
                                  Next

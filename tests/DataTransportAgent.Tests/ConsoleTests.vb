@@ -187,7 +187,7 @@ Public Class ConsoleTests
 
         ' Export puts the transport file on the clipboard; Import offers it and refuses it.
         WithDialogs(Sub() Click(F, "MIExportSynch"), Answer(DialogResult.OK))
-        Assert.Equal(A.StoragePathOnDisk, Clipboard.GetFileDropList()(0))
+        Assert.Equal({A.StoragePathOnDisk}, Clipboard.GetData(DataFormats.FileDrop))
         Dim Import As MenuItem = Member(Of ContextMenu)(F, "CMSynchTypes").MenuItems.Cast(Of MenuItem).First(Function(M) M.Text.StartsWith("Import"))
         Dim Offered As String = ""
         Seen = WithDialogs(Sub() Import.PerformClick(),
