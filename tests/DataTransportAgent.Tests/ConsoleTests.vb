@@ -194,9 +194,9 @@ Public Class ConsoleTests
                            Sub(D)
                                Offered = D.Controls.OfType(Of TextBox).First.Text
                                D.Controls.OfType(Of Button).First(Function(B) B.Text = "&Import").PerformClick()
+                               D.Close()
                            End Sub,
-                           Answer(DialogResult.OK),
-                           Sub(D) D.Close())
+                           Answer(DialogResult.OK))
         Assert.Equal(A.StoragePathOnDisk, Offered)
         ' Under the test host the plug-in scan finds no library, so the file is not read either.
         Assert.True(Seen(1).Contains("cannot be imported") OrElse Seen(1).Contains("could not be imported"), Seen(1))
