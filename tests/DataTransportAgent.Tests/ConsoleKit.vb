@@ -2,6 +2,10 @@ Imports System.IO
 Imports System.Reflection
 Imports System.Windows.Forms
 
+' The tests share process-wide state: the Main module, Trace.Listeners, Application.OpenForms
+' (whose dialogs the helpers below answer) and XDG_DATA_HOME. They run one at a time.
+<Assembly: Xunit.CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Helpers for the tests of part 006 that drive its forms: pumping messages while waiting,
 ''' reaching the designer's Friend controls, and answering the modal dialogs (message boxes,
