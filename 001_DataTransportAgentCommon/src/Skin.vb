@@ -83,7 +83,7 @@ Public Class Skin
         End Sub
     End Class
     <Xml.Serialization.XmlIgnore()>
-    Public SynchLicences As ArrayList
+    Public SynchLicences As New ArrayList
     Public ExpiryDate As Date
     Public LicensedTo As String
     Public LicensedFrom As String
