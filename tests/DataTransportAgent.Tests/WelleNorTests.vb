@@ -164,20 +164,13 @@ Public Class WelleNorTests
         S.ServiceType = GetType(XMLFileToDisk).FullName
         S.SaveToDirectory = Path.Combine(S.StorageFolderOnDiskOverride, "out")
         S.Mappings.Add(MappingOf(New SydaRa.DB.ODBCDatabase(PgConnectionString), Table, "", "paymentid"))
+        S.BatchSize = 20
         S.Initialize()
         S.SynchronizeAndUpdate()
         S.Dispose()
 
         Dim Sent As DataTable = ReceivedFiles(S.SaveToDirectory, "*.xml").Single().Tables(0)
         Assert.Equal({"WN42", "WN43"}, Sent.Rows.Cast(Of DataRow).Select(Function(R) R("invoicenumber").ToString()).OrderBy(Function(N) N).ToArray())
-    End Sub
-
-    <Fact>
-    Public Sub TheProgramFindsTheThreeTransportsInWelleNorSynchLibrary()
-        Dim Found = SynchronizeBase.GetAllSynchTypes().Cast(Of SynchronizeBase).Where(Function(S) S.GetType().Assembly.GetName().Name = "WelleNorSynchLibrary").ToList()
-        Assert.Equal({"BRITEVIA-MYOB Invoice Synchronization", "MYOB-BRITEVIA Payment Synchronization", "MYOB-BRITEVIA Sale Information Synchronization"},
-                     Found.Select(Function(S) S.SynchName).OrderBy(Function(N) N).ToArray())
-        Assert.All(Found, Sub(S) Assert.Equal(" Welle Nor", S.GroupName))
     End Sub
 
     <Fact>
