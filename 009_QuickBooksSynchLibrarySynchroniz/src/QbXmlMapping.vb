@@ -53,16 +53,15 @@ Imports QuickBooksSynchLibrary.QbXmlParsers
    End Property
 
    ''' <summary>
-   ''' Templates live in Data\QuickBooksMappingTemplates under the parent of the executable's
-   ''' folder, and missing folders are created. The lookup for "data" finds the "Data" folder
-   ''' because Windows file names ignore case.
+   ''' Templates live in data\QuickBooksMappingTemplates under the parent of the executable's
+   ''' folder, and missing folders are created.
    ''' </summary>
    Private Shared Function MappingTemplateDirectory() As DirectoryInfo
       Dim CurrentDir As New DirectoryInfo(System.IO.Path.GetDirectoryName(System.IO.Path.GetFullPath(Application.ExecutablePath)))
       CurrentDir = CurrentDir.Parent
 
       If CurrentDir.GetDirectories("data").Length = 0 Then
-         CurrentDir.CreateSubdirectory("Data")
+         CurrentDir.CreateSubdirectory("data")
       End If
       CurrentDir = CurrentDir.GetDirectories("data")(0)
 

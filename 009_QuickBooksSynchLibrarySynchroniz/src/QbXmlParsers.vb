@@ -52,7 +52,11 @@ Namespace Global.QuickBooksSynchLibrary.QbXmlParsers
         End Function
 
         Private Sub Flatten(ByVal Record As System.Xml.XmlElement)
-            For Each Aggregate As System.Xml.XmlElement In New ArrayList(Record.SelectNodes("*"))
+            Dim Aggregates As New List(Of System.Xml.XmlElement)
+            For Each Child As System.Xml.XmlElement In Record.SelectNodes("*")
+                Aggregates.Add(Child)
+            Next
+            For Each Aggregate As System.Xml.XmlElement In Aggregates
                 If Aggregate.SelectNodes("*").Count = 0 OrElse Record.SelectNodes(Aggregate.Name).Count > 1 Then Continue For
                 Flatten(Aggregate)
                 If Aggregate.SelectNodes("*/*").Count > 0 Then Continue For
