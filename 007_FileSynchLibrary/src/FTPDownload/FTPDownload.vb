@@ -436,7 +436,7 @@ Public Class FTPDownload
           Continue For
         End Try
         Dim FileStamp As Date = sFileInfo.LastModified
-        Dim fil As New IO.DirectoryInfo(IO.Path.GetDirectoryName(DestinationPath))
+        Dim fil As New System.IO.DirectoryInfo(System.IO.Path.GetDirectoryName(DestinationPath))
         If Not fil.Exists Then
           fil.Create()
         End If
@@ -612,7 +612,7 @@ Public Class FTPDownload
 #End Region
 
 #Region " FTP Properties "
-  Public Overrides Property AbortRequested() As Boolean Implements TransferInterface.IFtpServerUser.AbortRequested
+  Public Overrides Property AbortRequested() As Boolean
     Get
       Return MyBase._AbortRequested
     End Get
@@ -680,7 +680,7 @@ Public Class FTPFileExtended
     Get
       ' Path.Combine("/sub", "a.txt") gives "/sub\a.txt", which becomes "\sub\a.txt". With an
       ' empty Directory the result is just "a.txt".
-      Return IO.Path.Combine(Directory, FTPFile.Name).Replace("/", "\")
+      Return System.IO.Path.Combine(Directory, FTPFile.Name).Replace("/", "\")
     End Get
   End Property
   Public ReadOnly Property LastModified() As Date

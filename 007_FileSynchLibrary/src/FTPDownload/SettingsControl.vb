@@ -140,7 +140,7 @@ Namespace FTPDownload
         Private Sub BtnRegExLibrary_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnRegExLibrary.Click
             ' Shown without blocking and owned by the parent form; a chosen expression comes back
             ' through OnRegExSelected.
-            Dim F As New SelectRegexForm(AddressOf OnRegExSelected, RegexLibraryItem.RegexTypes.File_Matching)
+            Dim F As New SelectRegexForm(AddressOf OnRegExSelected, RegexLibraryItem.RegexTypes.FileNameRecognition)
             ParentForm.AddOwnedForm(F)
             F.Show()
         End Sub

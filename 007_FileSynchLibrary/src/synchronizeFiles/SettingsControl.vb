@@ -203,7 +203,7 @@ Public Class SettingsControl
     End Sub
 
     Private Sub BtnRegExLibrary_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnRegExLibrary.Click
-        Dim SRF As New TorteTo.SelectRegexForm(AddressOf OnRegExSelected, TorteTo.RegexLibraryItem.RegexTypes.FileName)
+        Dim SRF As New TorteTo.SelectRegexForm(AddressOf OnRegExSelected, TorteTo.RegexLibraryItem.RegexTypes.FileNameRecognition)
 
         ' An owned form stays in front of its owner and closes with it. Show is not modal, so the
         ' callback fills the filter later.

@@ -634,7 +634,7 @@ Public Class SynchronizeFiles
      ByVal ZippedFileName As String)
 
     'Compress file and add to zip
-    Dim Crc As New ICSharpCode.SharpZipLib.Checksums.Crc32
+    Dim Crc As New ICSharpCode.SharpZipLib.Checksum.Crc32
     Dim FZipEntry As ICSharpCode.SharpZipLib.Zip.ZipEntry
     Dim binaryData() As Byte
     Dim FStream As IO.FileStream
