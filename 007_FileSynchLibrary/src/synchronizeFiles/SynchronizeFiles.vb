@@ -519,7 +519,7 @@ Public Class SynchronizeFiles
       ' Regex.Escape makes the backslashes and dots in SourceDirectory match literally. Every
       ' occurrence is removed, case-sensitively. Example: "C:\Data\a\b.txt" with SourceDirectory
       ' "C:\Data" gives "a\b.txt".
-      Relative = Text.RegularExpressions.Regex.Replace(SourcePath, Text.RegularExpressions.Regex.Escape(SourceDirectory), "").TrimStart("\")
+      Relative = Text.RegularExpressions.Regex.Replace(SourcePath, Text.RegularExpressions.Regex.Escape(SourceDirectory), "").TrimStart("\"c, "/"c)
     Catch ex As Exception
       Trace.WriteLine("The system could not remove '" & SourceDirectory & "' from '" & SourcePath & _
         "' and your file names may have their capitalization removed. Please advise the software developers", "error")
@@ -645,7 +645,7 @@ Public Class SynchronizeFiles
     Try
       ' Entries are named relative to SourceDirectory. If that fails, the full path is used as the
       ' entry name.
-      ZippedFileName = Text.RegularExpressions.Regex.Replace(ZippedFileName, Text.RegularExpressions.Regex.Escape(SourceDirectory), "").TrimStart("\")
+      ZippedFileName = Text.RegularExpressions.Regex.Replace(ZippedFileName, Text.RegularExpressions.Regex.Escape(SourceDirectory), "").TrimStart("\"c, "/"c)
     Catch ex As Exception
       Trace.WriteLine("The file name '" & ZippedFileName & "' could not be parsed for the zip file and will be added with its full directory reference. Please advise the developer.", "error")
     End Try
