@@ -229,20 +229,27 @@ Public Class FileTransportTests
     End Sub
 
     <Fact>
-    Public Sub FtpDownloadFetchesTheTreeThenDeletesFilesGoneFromTheServer()
+    Public Sub FtpDownloadListsAndFetchesTheTreeThenDeletesFilesGoneFromTheServer()
         Dim Remote As String = Path.Combine(Root, "ftp", "remote")
         Write("a.txt", "a", Remote)
         Write(Path.Combine("sub", "b.txt"), "b", Remote)
         Write(Path.Combine("sub", "deeper", "c.txt"), "c", Remote)
         Dim Port As Integer = StartFtpServer(Path.Combine(Root, "ftp"))
         Dim S As FTPDownload.FTPDownload = NewSynch(Of FTPDownload.FTPDownload)()
+        Dim Listed As KeyValuePair(Of String, List(Of String)) = Nothing
         EditSettings(S, Sub(C)
                             Find(Of TextBox)(C, "TxtDestinationDirectory").Text = Dest
                             Pick(C, "DrpFiles", "All files")
                             Find(Of CheckBox)(C, "ChkSubDirectories").Checked = True
                             Find(Of CheckBox)(C, "ChkSynchronizeDeletions").Checked = True
                             SetFtp(C, Port, "/remote")
-                        End Sub)
+                        End Sub,
+                     Sub(Host, C)
+                         Find(Of TabControl)(C, "TabControl1").SelectedTab = Find(Of TabPage)(C, "TabSource")
+                         Listed = ReadDialog(Sub() Find(Of Button)(C, "BtnTestFiles").PerformClick())
+                     End Sub)
+        ' "View Selected Files" lists the remote tree.
+        Assert.Equal({"\sub\b.txt", "\sub\deeper\c.txt", "a.txt"}, Listed.Value.Select(Function(I) I.Split("|"c)(0)).OrderBy(Function(I) I, StringComparer.Ordinal).ToArray())
 
         S.SynchronizeAndUpdate()
         Assert.Equal("a", File.ReadAllText(Path.Combine(Dest, "a.txt")))
