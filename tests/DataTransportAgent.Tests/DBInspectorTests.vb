@@ -2,6 +2,7 @@ Imports SydaRa.DB
 Imports SydaRa.DB.DBInspector
 Imports SydaRa.DB.DBInspector.DBEntities
 Imports Xunit
+Imports Xunit.Abstractions
 
 ''' <summary>
 ''' The DB Inspector Engine on two Access databases (the Jet stand-in), filled through MSAccess. Engine waits
@@ -12,8 +13,10 @@ Public Class DBInspectorTests
 
     Private ReadOnly Folder As String = IO.Path.Combine(IO.Path.GetTempPath, "dta-inspector-" & Guid.NewGuid.ToString("N"))
     Private ReadOnly Engines As New List(Of Engine)
+    Private ReadOnly Output As ITestOutputHelper
 
-    Public Sub New()
+    Public Sub New(Output As ITestOutputHelper)
+        Me.Output = Output
         IO.Directory.CreateDirectory(Folder)
     End Sub
 
@@ -140,14 +143,27 @@ Public Class DBInspectorTests
         Assert.DoesNotContain(E.Inspector2.SelectedSql.Cast(Of SqlCommand), Function(C) C.Type = SqlCommand.SqlCommandTypes.AddColumn)
     End Sub
 
+    ''' <summary>
+    ''' The README example: it prints the script of the difference.
+    ''' </summary>
     <Fact>
-    Public Sub TheScriptWritesEachSelectedCommandFollowedByGO()
-        Dim E As Engine = LoadedEngine(NewProfile("Prices"))
-        E.Compare(False)
+    Public Sub TheReadmeExampleScriptsTheDifferenceWithGOAfterEachCommand()
+        Dim P As Profile = NewProfile("Prices")
         Dim Script As String = IO.Path.Combine(Folder, "scripts", "difference.sql")
-        E.ScriptDifference(Script)
+
+        Using E As New Engine With {.CurrentProfile = P}
+            E.Connect(True, True)
+            E.LoadSource()
+            E.LoadDestination()
+            E.Compare(True)
+            E.ApplyRulesToDifference(10, New Hashtable, 0, 0)
+            E.ScriptDifference(Script)
+        End Using
+        Output.WriteLine(IO.File.ReadAllText(Script))
+
         Dim Lines As String() = IO.File.ReadAllLines(Script).Where(Function(L) L.Trim <> "").ToArray
-        Assert.Equal({"create table [Orders] ([Id] integer)", "GO",
+        Assert.Equal({"drop table [Old]", "GO", "alter table [Customers] alter column [Name] text(50)", "GO", "alter table [Customers] add column [Email] text(100)", "GO",
+                      "create table [Orders] ([Id] integer)", "GO",
                       "delete from [Prices]", "insert into [Prices]([code], [price]) values ('A', 1.5)", "insert into [Prices]([code], [price]) values ('B', 2)", "GO"},
                      Lines)
     End Sub
