@@ -163,7 +163,7 @@ Public Class DownloadHTTP
 
     End Sub
     Private Sub AddFileToZip(ByRef Zip As ICSharpCode.SharpZipLib.Zip.ZipOutputStream, ByVal SourceFileName As String, ByVal ZippedFileName As String)
-        Dim crc As New ICSharpCode.SharpZipLib.Checksums.Crc32()
+        Dim crc As New ICSharpCode.SharpZipLib.Checksum.Crc32()
         Dim item As ICSharpCode.SharpZipLib.Zip.ZipEntry
         Dim fs As FileStream = File.OpenRead(SourceFileName)
 

@@ -147,7 +147,7 @@ Public Class SettingsControl
     End Sub
 
     Private Sub BtnRegExLibrary_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnRegexLibrary.Click
-        Dim RegExSelect As New SelectRegexForm(AddressOf Me.OnRegExSelected, RegexLibraryItem.RegexTypes.Items)
+        Dim RegExSelect As New SelectRegexForm(AddressOf Me.OnRegExSelected, RegexLibraryItem.RegexTypes.TextParsingAndReplacement)
         ' The form is shown without blocking, and the choice arrives through OnRegExSelected.
         Me.ParentForm.AddOwnedForm(RegExSelect)
         RegExSelect.Show()

@@ -35,7 +35,7 @@ Namespace RssFeed
             Dim result As String = ""
             Try
                 Dim itemCount As Integer = 0
-                For Each matchResult As Match In Regex.Matches(FullHTML, "<item>(?<content>.*?)\</item>", RegexOptions.Singleline Or RegexOptions.IgnoreCase)
+                For Each matchResult As Match In Regex.Matches(FullHTML, "<item>(?<content>.*?)\</item>", System.Text.RegularExpressions.RegexOptions.Singleline Or System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                     itemCount += 1
                     If itemCount > LimitItems Then Exit For
                     Dim iContent As String = matchResult.Value
@@ -61,7 +61,7 @@ Namespace RssFeed
                 Next matchResult
                 If Me.EmailEntirePage Or Me.ShowHeaderInfo Then
                     Try
-                        Dim ThisMatch As Match = Regex.Match(FullHTML, "<channel>(?<content>.*?)\</channel>", RegexOptions.Singleline Or RegexOptions.IgnoreCase)
+                        Dim ThisMatch As Match = Regex.Match(FullHTML, "<channel>(?<content>.*?)\</channel>", System.Text.RegularExpressions.RegexOptions.Singleline Or System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                         Dim channelHeaderContent As String = ""
                         If ThisMatch IsNot Nothing AndAlso ThisMatch.Success Then
                             Dim ChannelHeaderMatch As String = ThisMatch.Value
@@ -70,7 +70,7 @@ Namespace RssFeed
                             Dim RssLink As String = GetRssComponent(ChannelHeaderMatch, "link")
                             Dim RssCopyright As String = GetRssComponent(ChannelHeaderMatch, "copyright")
                             channelHeaderContent = "<font size=2 color=#666666>" + RssTitle + "</font><br>" + RssDescription
-                            Dim ImageMatch As Match = Regex.Match(FullHTML, "<image>(?<content>.*?)\</image>", RegexOptions.Singleline Or RegexOptions.IgnoreCase)
+                            Dim ImageMatch As Match = Regex.Match(FullHTML, "<image>(?<content>.*?)\</image>", System.Text.RegularExpressions.RegexOptions.Singleline Or System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                             If ImageMatch IsNot Nothing AndAlso ImageMatch.Success Then
                                 Dim RssHeaderMatch As String = ImageMatch.Value
                                 Dim ImageUrl As String = GetRssComponent(RssHeaderMatch, "url")
@@ -101,7 +101,7 @@ Namespace RssFeed
 #Region "Private methods"
 
         Private Function GetRssComponent(ByVal Input As String, ByVal TagName As String) As String
-            Dim thisMatch As Match = Regex.Match(Input, "(.*?)<" + TagName + ">(?<result>.*?)</" + TagName + ">(.*?)", RegexOptions.Singleline Or RegexOptions.IgnoreCase)
+            Dim thisMatch As Match = Regex.Match(Input, "(.*?)<" + TagName + ">(?<result>.*?)</" + TagName + ">(.*?)", System.Text.RegularExpressions.RegexOptions.Singleline Or System.Text.RegularExpressions.RegexOptions.IgnoreCase)
             If thisMatch.Success Then
                 Return thisMatch.Result("${result}")
             End If
