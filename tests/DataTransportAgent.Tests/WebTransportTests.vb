@@ -97,6 +97,9 @@ Public Class WebTransportTests
         Assert.True(Run(Synch))
         Assert.Equal("[10][20]", Synch.GetHtmlForPopup())
         Assert.False(Run(Synch))
+        File.Delete(Path.Combine(Site, "prices.htm"))
+        Assert.False(Run(Synch))
+        Assert.Equal("", Synch.GetHtmlForPopup())
     End Sub
     <Fact>
     Public Sub RssFeed_ShowsTheHeaderAndOnlyTheFirstItems()
