@@ -33,12 +33,6 @@ Public Class DiskSpace
         ElseIf MaxUsedPercent < 0 Then
             Return "No maximum disk usage (Percent) has been supplied"
         End If
-        ' The class's own checks run first, so the base class message only appears once both
-        ' thresholds are valid.
-        Dim strT As String = MyBase.CheckSettings
-        If strT <> "" Then
-            Return strT
-        End If
     End Function
 
     Public Overrides Function GetSettingsControl() As TorteTo.SettingsControlBase
@@ -141,7 +135,7 @@ Public Class DiskSpace
 
                 ' Drive roots look like "C:\", so their first two characters are compared with
                 ' the normalised letter.
-                If Me.DiskLetter = "" Or Me.DiskLetter = ADisk.Substring(0, 2) Then
+                If Me.DiskLetter = "" Or Me.DiskLetter = Left(ADisk, 2) Then
                     ' DriveInfo properties can throw for a drive that is not ready.
                     Dim DriveInfo As New System.IO.DriveInfo(ADisk)
                     Dim DriveSize As Long = DriveInfo.TotalFreeSpace
@@ -194,7 +188,7 @@ Public Class DiskSpace
             For Each item In DiskList
                 ' Gigabytes are decimal here, so 1 means 1,000,000,000 bytes, while
                 ' DiskItem.ToString divides by 1024 three times.
-                If item.FreeSpace > (Me.MinSpaceGigabytes * 1000 * 1000 * 1000) Then
+                If item.FreeSpace > (Me.MinSpaceGigabytes * 1000L * 1000 * 1000) Then
                     IsCriteriaMet = True
                     Exit For
                 End If
@@ -272,7 +266,7 @@ Public Class DiskSpace
         If Me.MinSpaceGigabytes > -1 Then
             For Each item In DiskList
                 ' Free space exactly equal to the minimum counts as a problem.
-                If item.FreeSpace <= (Me.MinSpaceGigabytes * 1000 * 1000 * 1000) Then
+                If item.FreeSpace <= (Me.MinSpaceGigabytes * 1000L * 1000 * 1000) Then
                     IsCriteriaMet = True
                     Exit For
                 End If

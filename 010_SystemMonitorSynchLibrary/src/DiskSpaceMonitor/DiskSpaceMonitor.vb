@@ -110,6 +110,7 @@ Namespace DiskSpaceMonitor
             If DriveName = "" Then
                 strErrors.Append("Please specify the drive which you would like to monitor")
             End If
+            Return strErrors.ToString
         End Function
 
         Public Overloads Overrides Function GetSettingsControl() As TorteTo.SettingsControlBase
