@@ -14,6 +14,7 @@ Public Class DiskSpace
     Public MaxUsedPercent As Integer = -1
     Public DiskLetter As String = ""
     Public UseWMI As Boolean = True
+    <System.Xml.Serialization.XmlIgnore()> _
     Public DiskList As New ArrayList
     Private _LastTransport As Date
 
