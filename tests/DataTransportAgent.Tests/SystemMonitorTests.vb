@@ -53,12 +53,15 @@ Public Class SystemMonitorTests
         Dim Output As String = IO.Path.Combine(Job.StorageFolderOnDiskOverride, "output.txt")
         SaveSettings(Job, "TxtPathToFile", "/bin/sh", "TxtArguments", "-c ""cat '" & Data & "'""",
                      "ChkWaitForExit", True, "TxtProcessTimeout", "20", "ChkOverwriteOutput", True,
-                     "ChkSaveOutputToDisk", True, "TxtSaveOutputFile", Output, "ChkWaitBeforeSendingText", False)
+                     "ChkSaveOutputToDisk", True, "TxtSaveOutputFile", Output, "ChkEmailOutput", True, "ChkWaitBeforeSendingText", False)
         IO.File.WriteAllText(Data, "one")
 
         Assert.True(Run(Job))
         Assert.Equal("one", Job.GetHtmlForPopup)
         Assert.Equal("one", IO.File.ReadAllText(Output))
+        Dim Mail As New Net.Mail.MailMessage
+        Job.AppendNotification(Mail)
+        Assert.Equal("one", Mail.Body)
         Job.CleanUp()
         Assert.False(Run(Job))
         Job.CleanUp()
