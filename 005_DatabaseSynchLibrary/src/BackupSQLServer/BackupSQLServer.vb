@@ -20,14 +20,14 @@ Public Class BackupSQLServer
     Protected Overrides Sub _Transport()
         Dim DatabaseRequested As MSSqlServer
         Dim AdditionalText As String
-        Dim pdiinfo As IO.DirectoryInfo
+        Dim pdiinfo As System.IO.DirectoryInfo
 
         'Make sure we have everything
         If ServerName = "" Or DatabaseName = "" Then Throw New Exception("No connection string has been specified")
         ' An empty or malformed path is reported as a settings error before any connection is
         ' made.
         Try
-            pdiinfo = New IO.DirectoryInfo(IO.Path.GetDirectoryName(PathOnDisk))
+            pdiinfo = New System.IO.DirectoryInfo(System.IO.Path.GetDirectoryName(PathOnDisk))
         Catch ex As Exception
             Throw New Exception("You must specify a valid filename to save the backup to")
         End Try

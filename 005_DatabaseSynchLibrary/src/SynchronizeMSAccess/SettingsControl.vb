@@ -81,7 +81,7 @@ Public Class SettingsControl
     Private Sub SaveDatabaseDetails()
         synch.SourceMDBPath = Me.TxtSource.Text
         synch.SourceMDBWorkGroupPath = Me.TxtWorkgroup.Text
-        Synch.SourceDBPassword() = Me.TxtPassword.Text
+        Synch.SourceDBPassword = Me.TxtPassword.Text
         synch.SourceDBUsername = Me.TxtUserName.Text
         ' Called after all four fields are set, so the next connection uses the new values
         ' together.
