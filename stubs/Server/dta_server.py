@@ -16,8 +16,8 @@ It stands in for the vendor's server, which cannot be had here. One small progra
 It decodes what it receives and stores each accepted call as an XML file in its own folder
 (NNNN_<action>_<table>.xml, numbered in arrival order). A request that is wrong gets an error
 answer: a user id or password that is not the configured one, data that does not decompress
-or parse, rows for a table whose structure was never sent, columns outside that structure,
-key columns missing from the rows, an unknown action. With --max-rows, an upload past that
+or parse, uploaded rows for a table whose structure was never sent or with columns outside it,
+deleted rows without their key columns, an unknown action. With --max-rows, an upload past that
 many stored rows gets a non-recoverable error (the storage is full).
 
 Usage: dta_server.py --folder DIR [--port N] [--user ID --password PWD] [--max-rows N]
@@ -247,7 +247,6 @@ class Handler(http.server.BaseHTTPRequestHandler):
             missing = [n for n in names if n.lower() not in present]
             if missing:
                 raise RequestError("The rows have no key column '%s'" % missing[0])
-        self.known_columns(table, rows)
         keys = "".join('<Key Name="%s" Type="%s"/>' % (escape(n), escape(t)) for n, t in zip(names, types))
         self.server.store.save("delete", table, "<DeleteRecords>%s%s</DeleteRecords>\n" % (keys, xml_text))
         return "%d rows deleted" % len(rows)

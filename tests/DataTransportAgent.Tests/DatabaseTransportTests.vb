@@ -20,6 +20,27 @@ Public Module DatabaseTestHosts
     Public Const PgDsn As String = "DTATest"
 
     Private ReadOnly PgReady As New Lazy(Of Boolean)(AddressOf PreparePostgres)
+    Private ReadOnly TempFolders As New List(Of String)
+
+    ''' <summary>
+    ''' A new folder name under the temp folder; the folder is deleted when the database tests end.
+    ''' </summary>
+    Public Function TempFolder(Prefix As String) As String
+        Dim Folder As String = Path.Combine(Path.GetTempPath(), Prefix & Guid.NewGuid().ToString("N"))
+        SyncLock TempFolders
+            TempFolders.Add(Folder)
+        End SyncLock
+        Return Folder
+    End Function
+
+    Public Sub DeleteTempFolders()
+        For Each F As String In TempFolders
+            Try
+                Directory.Delete(F, True)
+            Catch ex As Exception
+            End Try
+        Next
+    End Sub
 
     Public ReadOnly Property RepoRoot As String
         Get
@@ -61,7 +82,7 @@ Public Module DatabaseTestHosts
             If Proc.ExitCode <> 0 Then Throw New Exception("PostgreSQL is not reachable (start it first, e.g. pg_ctlcluster 15 main start): " & Err)
         End Using
 
-        Dim Folder As String = Path.Combine(Path.GetTempPath(), "dta-odbc-" & Process.GetCurrentProcess().Id)
+        Dim Folder As String = TempFolder("dta-odbc-")
         Directory.CreateDirectory(Folder)
         File.WriteAllText(Path.Combine(Folder, "odbc.ini"),
             "[" & PgDsn & "]" & vbLf & "Driver=PostgreSQL Unicode" & vbLf & "Servername=127.0.0.1" & vbLf & "Port=5432" & vbLf &
@@ -124,7 +145,7 @@ Public Module DatabaseTestHosts
     ''' A transport folder X/Synchs/&lt;id&gt; with the empty mapping template in X/data.
     ''' </summary>
     Public Function NewTransportFolder() As String
-        Dim Root As String = Path.Combine(Path.GetTempPath(), "dta-db-" & Guid.NewGuid().ToString("N"))
+        Dim Root As String = TempFolder("dta-db-")
         Directory.CreateDirectory(Path.Combine(Root, "data"))
         File.WriteAllBytes(Path.Combine(Root, "data", "DBSynchMappings_Empty.mdb"), New Byte() {})
         Dim Folder As String = Path.Combine(Root, "Synchs", Guid.NewGuid().ToString())
@@ -209,7 +230,7 @@ Public Module DatabaseTestHosts
     ''' folder of its own.
     ''' </summary>
     Public Function StartDtaServer(Optional ExtraArguments As String = "") As HostProcess
-        Dim Folder As String = Path.Combine(Path.GetTempPath(), "dta-server-" & Guid.NewGuid().ToString("N"))
+        Dim Folder As String = TempFolder("dta-server-")
         Dim H As New HostProcess(Python, """" & Path.Combine(RepoRoot, "stubs", "Server", "dta_server.py") & """ --folder """ & Folder & """ --user u1 --password p1 " & ExtraArguments, Folder)
         Dim Line As String = H.Proc.StandardOutput.ReadLine()
         If Line Is Nothing OrElse Not Line.StartsWith("listening on ") Then
@@ -224,7 +245,7 @@ Public Module DatabaseTestHosts
     ''' Debian's pyftpdlib on a free port, with user u1 / p1 writing into a folder of its own.
     ''' </summary>
     Public Function StartFtpServer() As HostProcess
-        Dim Folder As String = Path.Combine(Path.GetTempPath(), "dta-ftp-" & Guid.NewGuid().ToString("N"))
+        Dim Folder As String = TempFolder("dta-ftp-")
         Directory.CreateDirectory(Folder)
         Dim Port As Integer = FreePort()
         Dim H As New HostProcess(Python, "-m pyftpdlib -i 127.0.0.1 -p " & Port & " -w -d """ & Folder & """ -u u1 -P p1", Folder)
@@ -282,6 +303,14 @@ End Module
 
 <CollectionDefinition("Database", DisableParallelization:=True)>
 Public Class DatabaseCollection
+    Implements ICollectionFixture(Of DatabaseTempFolders)
+End Class
+
+Public Class DatabaseTempFolders
+    Implements IDisposable
+    Public Sub Dispose() Implements IDisposable.Dispose
+        DeleteTempFolders()
+    End Sub
 End Class
 
 <Collection("Database")>
@@ -390,6 +419,14 @@ Public Class DatabaseTransportTests
             Dim Rows As DataTable = Received.Single().Tables(0)
             Assert.Equal(People, Rows.TableName)
             Assert.Equal({"Ann", "Bob"}, Rows.Rows.Cast(Of DataRow).Select(Function(R) R("name").ToString()).OrderBy(Function(N) N).ToArray())
+
+            ' The HTTP and web service receivers are also told of a deleted row (over FTP it is not sent).
+            If Service <> "XMLFile" Then
+                PgExec("delete from " & People & " where id = ?", 1)
+                S.SynchronizeAndUpdate()
+                Dim Deleted As DataSet = ReceivedFiles(Host.Folder, If(Service = "DTAWebService", "*_delete_*.xml", "*_httpdelete_*.xml")).Single()
+                Assert.Equal("1", Deleted.Tables(People).Rows.Cast(Of DataRow).Single()("id").ToString())
+            End If
         End Using
         S.Dispose()
     End Sub

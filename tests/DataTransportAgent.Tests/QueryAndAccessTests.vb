@@ -1,4 +1,7 @@
 Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Threading.Tasks
 Imports DatabaseSynchLibrary.synchronizeDatabase
 Imports SydaRa.DB
 Imports TorteTo.TransferInterface.ServiceTypes
@@ -80,9 +83,22 @@ Public Class QueryAndAccessTests
 
     <Fact>
     Public Sub BackupBuildsTheStatementForFullAndDifferentialWithTrustedOrSqlSecurity()
+        ' No SQL Server runs here: this port closes each connection, so the login fails at once.
+        Dim Refuser As New TcpListener(IPAddress.Loopback, 0)
+        Refuser.Start()
+        Dim Server As String = "127.0.0.1," & CType(Refuser.LocalEndpoint, IPEndPoint).Port
+        Dim Closing As Task = Task.Run(Sub()
+                                           Try
+                                               Do
+                                                   Refuser.AcceptTcpClient().Close()
+                                               Loop
+                                           Catch ex As SocketException
+                                           End Try
+                                       End Sub)
+
         Dim Full As New DatabaseSynchLibrary.BackupSQLServer.BackupSQLServer
         Full.StorageFolderOnDiskOverride = NewTransportFolder()
-        Full.ServerName = "127.0.0.1,1"
+        Full.ServerName = Server
         Full.DatabaseName = "Sales]DB"
         Full.PathOnDisk = "C:\Backups\it's.bak"
         Full.Transport()
@@ -92,7 +108,7 @@ Public Class QueryAndAccessTests
 
         Dim Differential As New DatabaseSynchLibrary.BackupSQLServer.BackupSQLServer
         Differential.StorageFolderOnDiskOverride = NewTransportFolder()
-        Differential.ServerName = "127.0.0.1,1"
+        Differential.ServerName = Server
         Differential.DatabaseName = "Sales"
         Differential.UserName = "sa"
         Differential.Password = "pw"
@@ -103,6 +119,7 @@ Public Class QueryAndAccessTests
         Assert.Contains("- Differential Backup ", Differential.SQL)
         Assert.Contains("User ID=sa", Differential.ConnectionString)
         Assert.DoesNotContain("Integrated Security", Differential.ConnectionString)
+        Refuser.Stop()
     End Sub
 
     <Fact>
