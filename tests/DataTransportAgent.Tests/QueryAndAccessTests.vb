@@ -144,7 +144,8 @@ Public Class QueryAndAccessTests
         Dim S As New DatabaseSynchLibrary.SynchronizeMSAccess.SynchronizeMSAccess
         S.StorageFolderOnDiskOverride = Folder
         S.SourceMDBPath = SourcePath
-        S.SourceMDBWorkGroupPath = ""
+        S.SourceMDBWorkGroupPath = Path.Combine(Folder, "system.mdw")
+        File.WriteAllBytes(S.SourceMDBWorkGroupPath, New Byte() {})
         S.BatchSize = 20
         S.ServiceType = GetType(XMLFileToDisk).FullName
         S.SaveToDirectory = Path.Combine(Folder, "out")
