@@ -1,5 +1,8 @@
 Imports Xunit
 
+' Windows Forms under Mono is not safe across threads: the test classes run one after another.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 Public Class ConversionTests
     <Fact>
     Public Sub ConversionsAreSafeForNothingDBNullAndText()
