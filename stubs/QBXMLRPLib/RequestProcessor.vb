@@ -6,10 +6,8 @@
 ' the qbXML response QBXML/QBXMLMsgsRs/<XQueryRs statusCode=...>.
 Namespace QBXMLRPLib
 
-    ''' <summary>How a session opens the company file. The stand-in opens it the same way for each.</summary>
+    ''' <summary>How a session opens the company file (the callers leave it to QuickBooks).</summary>
     Public Enum QBFileMode
-        qbFileOpenSingleUser = 0
-        qbFileOpenMultiUser = 1
         qbFileOpenDoNotCare = 2
     End Enum
 
