@@ -104,7 +104,7 @@ Friend Module ConsoleKit
     End Function
 
     ''' <summary>Collects what is traced while a test runs.</summary>
-    Public Class TraceCapture
+    Public Class TraceLines
         Inherits Diagnostics.TraceListener
         Public ReadOnly Lines As New List(Of String)
         Public Overrides Sub Write(ByVal message As String)

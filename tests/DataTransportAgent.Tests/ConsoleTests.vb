@@ -19,7 +19,7 @@ Public Class ConsoleTests
 
     Private ReadOnly Root As String = Path.Combine(Path.GetTempPath(), "dta-console-" & Guid.NewGuid.ToString("N"))
     Private ReadOnly OldDataHome As String = Environment.GetEnvironmentVariable("XDG_DATA_HOME")
-    Private ReadOnly Traced As New TraceCapture
+    Private ReadOnly Traced As New TraceLines
     Private Count As Integer = 0
 
     Public Sub New()
