@@ -16,6 +16,7 @@ Public Class EmailMessenger
     Private EmailSubject As String = ""
     Public Sub New()
         EmailMgr = New EmailManager(True)
+        EmailSubject = Main.Settings.GetSetting(LocalSettings.Keys.Email_Subject, "")
     End Sub
 
     Public Sub AddSynch(ByRef Synch As TorteTo.SynchronizeBase)
@@ -31,8 +32,8 @@ Public Class EmailMessenger
             End If
 
             ' Addresses are separated by semicolons. Blank entries, such as one after a trailing
-            ' semicolon, are skipped.
-            For Each EmailAddresses As String In Synch.EmailAddresses.Split(";"c)
+            ' semicolon, are skipped, and a repeated address is taken once.
+            For Each EmailAddresses As String In Synch.EmailAddresses.Split(";"c).Select(Function(A) A.Trim).Distinct
                 Dim Target As String = EmailAddresses
                 Target = Target.Trim
                 If Target <> "" Then
@@ -47,7 +48,7 @@ Public Class EmailMessenger
                     Else
                         Message = New MailMessage
                     End If
-                    Message.To.Add(New MailAddress(Target))
+                    If Not Message.To.Contains(New MailAddress(Target)) Then Message.To.Add(New MailAddress(Target))
 
                     'Set the subject
                     If Message.Subject = "" Then
