@@ -48,7 +48,10 @@ Public Class CheckForUpdatesForm
     End Sub
 
     Private Sub CheckForUpdates()
-        Dim Address As String = SydaRa.Conversion.ToText(System.Configuration.ConfigurationManager.AppSettings("UpdateCheckAddress"))
+        ' Read from the program's .config file itself: under Mono, once System.Web.Services has been used (the DTA
+        ' web service transport), ConfigurationManager.AppSettings reads the web configuration instead.
+        Dim Setting As System.Configuration.KeyValueConfigurationElement = System.Configuration.ConfigurationManager.OpenExeConfiguration(System.Configuration.ConfigurationUserLevel.None).AppSettings.Settings("UpdateCheckAddress")
+        Dim Address As String = If(Setting Is Nothing, "", SydaRa.Conversion.ToText(Setting.Value))
         If Address = "" Then
             LblResult.Text = "No update address is set (UpdateCheckAddress in the program's .config file)."
             Exit Sub

@@ -129,8 +129,10 @@ class Handler(http.server.BaseHTTPRequestHandler):
 
     def do_GET(self):
         url = urllib.parse.urlsplit(self.path)
-        # Issue 12: the update check (the latest version, read from a file) is answered here,
-        # on its own path; it is not written yet.
+        if url.path.endswith("/latestversion.txt"):
+            # The update check (?product=&version=): the latest version, read from the folder's file.
+            with open(os.path.join(self.server.store.folder, "latestversion.txt"), encoding="utf-8") as f:
+                return self.reply(200, f.read().strip(), "text/plain; charset=utf-8")
         query = urllib.parse.parse_qsl(url.query, keep_blank_values=True)
         pairs = query if any(k == "actiontype" for k, _ in query) else list(self.headers.items())
         try:
