@@ -466,8 +466,6 @@ Public Class FTPDownload
           MappingDB.RunSQL(strSql)
         End If
       End If
-      ' Allow events to process
-      Application.DoEvents()
     Next
     If Not ftp Is Nothing Then
       If ftp.IsConnected Then

@@ -553,7 +553,6 @@ Public Class SynchronizeFiles
       For Each f In Files
         If Me.AbortRequested Then Exit Function
         FilesZipped += 1
-        Application.DoEvents()
         Trace.WriteLine("Compressing " & f.FullName)
         ' "/" is floating division, rounded on assignment. Example: 1 of 3 files gives 33.33,
         ' shown as 33%. An empty list never enters the loop, so there is no division by zero.
@@ -744,8 +743,6 @@ Public Class SynchronizeFiles
           MappingDB.RunSQL(SQL)
         End If
       End If
-
-      Application.DoEvents()
 
     Next
 
