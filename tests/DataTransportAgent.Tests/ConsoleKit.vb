@@ -1,6 +1,10 @@
 Imports System.IO
 Imports System.Reflection
 Imports System.Windows.Forms
+Imports Xunit
+Imports TorteTo
+Imports DataTransportAgent
+Imports FileSynchLibrary.synchronizeFiles
 
 ''' <summary>
 ''' Helpers for the tests of part 006 that drive its forms: pumping messages while waiting,
@@ -123,3 +127,99 @@ Friend Module ConsoleKit
     End Class
 
 End Module
+
+''' <summary>
+''' The setting of the tests that run part 006's Main module behind the licence: a plain New Skin
+''' that grants nothing, settings in a temp folder (XDG_DATA_HOME), file transports (007) that the
+''' tests build, each stored in X/Synchs/n with the mapping template in X/data, and the trace.
+''' </summary>
+Public MustInherit Class MainTestBase
+    Implements IDisposable
+
+    Protected ReadOnly Root As String = Path.Combine(Path.GetTempPath(), "dta-console-" & Guid.NewGuid.ToString("N"))
+    Private ReadOnly OldDataHome As String = Environment.GetEnvironmentVariable("XDG_DATA_HOME")
+    Friend ReadOnly Traced As New TraceLines
+    Private Count As Integer = 0
+
+    Public Sub New()
+        Directory.CreateDirectory(Path.Combine(Root, "data"))
+        File.WriteAllText(Path.Combine(Root, "data", "DBSynchMappings_Empty.mdb"), "")
+        Environment.SetEnvironmentVariable("XDG_DATA_HOME", Path.Combine(Root, "appdata"))
+        Main.Settings = New LocalSettings
+        Main.CurrentSkin = New DataTransportAgentCommon.Skin
+        Main.ErrorTrace = New SydaRa.IO.Trace.TraceTypeListener("error")
+        Main.CurrentSynchs("").Clear()
+        ' As Initialise does: the module's own timer would tick every 100 ms.
+        Main.SynchTimer = New System.Timers.Timer(60000)
+        Trace.Listeners.Add(Traced)
+    End Sub
+
+    Public Overridable Sub Dispose() Implements IDisposable.Dispose
+        Trace.Listeners.Remove(Traced)
+        For Each F As Form In Application.OpenForms.Cast(Of Form).ToList()
+            If TypeOf F Is ViewSynchsForm Then F.Close()
+        Next
+        WaitFor(Function() Not Main.SystemWorking, 30)
+        Main.CurrentSynchs("").Clear()
+        Environment.SetEnvironmentVariable("XDG_DATA_HOME", OldDataHome)
+        Main.Settings = New LocalSettings
+        Try
+            Directory.Delete(Root, True)
+        Catch
+        End Try
+    End Sub
+
+#Region "Helpers"
+
+    ''' <summary>A file transport from X/src-n to X/dest-n holding one file, added to Main.</summary>
+    Protected Function AddTransport(ByVal Name As String) As SynchronizeFiles
+        Count += 1
+        Dim S As New SynchronizeFiles
+        S.Name = Name
+        S.ShowPopup = False
+        S.PollInterval = 15
+        S.StorageFolderOnDiskOverride = Directory.CreateDirectory(Path.Combine(Root, "Synchs", CStr(Count))).FullName
+        S.SourceDirectory = Directory.CreateDirectory(Path.Combine(Root, "src-" & Count)).FullName & Path.DirectorySeparatorChar
+        S.DestinationDirectory = Directory.CreateDirectory(Path.Combine(Root, "dest-" & Count)).FullName & Path.DirectorySeparatorChar
+        File.WriteAllText(Path.Combine(S.SourceDirectory, "a.txt"), Name)
+        S.DisplayOrder("") = Count - 1
+        S.SaveToDisk()
+        S.Initialize()
+        Main.AddSynch(S, "test")
+        Return S
+    End Function
+
+    Protected Shared Function Copied(ByVal S As SynchronizeFiles) As Boolean
+        Return File.Exists(Path.Combine(S.DestinationDirectory, "a.txt"))
+    End Function
+
+    ''' <summary>Opens the console as the tray does and waits until it has bound the transports.</summary>
+    Protected Shared Function OpenConsole() As ViewSynchsForm
+        Main.ShowSynchs()
+        Dim F As ViewSynchsForm = Application.OpenForms.OfType(Of ViewSynchsForm).Last
+        Assert.True(WaitFor(Function() Member(Of Boolean)(F, "IsLoaded")))
+        Return F
+    End Function
+
+    Protected Shared Function Rows(ByVal F As ViewSynchsForm) As ListView.ListViewItemCollection
+        Return Member(Of ListView)(F, "LstSynchs").Items
+    End Function
+
+    Protected Shared Sub SelectOnly(ByVal F As ViewSynchsForm, ByVal S As SynchronizeBase)
+        For Each LI As ListViewItem In Rows(F)
+            LI.Selected = LI.Tag Is S
+        Next
+    End Sub
+
+    Protected Shared Sub RunAndWait(ByVal Act As Action)
+        Act()
+        Assert.True(WaitFor(Function() Not Main.SystemWorking))
+    End Sub
+
+    Protected Shared Function Reload(ByVal S As SynchronizeBase) As SynchronizeBase
+        Return SynchronizeBase.LoadSynchFromDisk(S.StoragePathOnDisk, New ArrayList From {New SynchronizeFiles})
+    End Function
+
+#End Region
+
+End Class

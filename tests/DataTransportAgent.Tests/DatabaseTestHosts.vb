@@ -50,7 +50,7 @@ Public Module DatabaseTestHosts
         End Get
     End Property
 
-    Private ReadOnly Property Python As String
+    Public ReadOnly Property Python As String
         Get
             Return If(File.Exists("/usr/bin/python3"), "/usr/bin/python3", "python3")
         End Get
@@ -248,6 +248,13 @@ Public Module DatabaseTestHosts
         Dim Port As Integer = FreePort()
         Dim H As New HostProcess(Python, "-m pyftpdlib -i 127.0.0.1 -p " & Port & " -w -d """ & Folder & """ -u u1 -P p1", Folder)
         H.Address = Port.ToString()
+        Return Listening(H, Port, "The FTP server")
+    End Function
+
+    ''' <summary>
+    ''' The host once it takes connections on the port (else it is stopped and the test fails).
+    ''' </summary>
+    Public Function Listening(H As HostProcess, Port As Integer, What As String) As HostProcess
         For I As Integer = 1 To 100
             Try
                 Using C As New TcpClient("127.0.0.1", Port)
@@ -258,7 +265,7 @@ Public Module DatabaseTestHosts
             End Try
         Next
         H.Dispose()
-        Throw New Exception("The FTP server did not start")
+        Throw New Exception(What & " did not start")
     End Function
 
     ''' <summary>
