@@ -849,6 +849,8 @@ Public MustInherit Class SynchronizeBase
         ' before closing it.
         MappingDB.CloseConnection()
         _MappingDB = Nothing
+        ' A copy of a referenced item gets a folder of its own too.
+        StorageFolderOnDiskOverride = ""
 
         _ResetProperties()
 

@@ -487,7 +487,7 @@ Partial Public Module Main
 
   Private Sub _SynchronizeSystem()
     Dim TraceListener As SydaRa.IO.Trace.HTMLTraceListener
-    ShowTraceFormMarshaller.Invoke()
+    FrmPopup.Invoke(ShowTraceFormMarshaller)
     Dim EmailMessenger As New EmailMessenger
     Dim PopupMessenger As New PopupMessenger
     Try
@@ -535,7 +535,7 @@ Partial Public Module Main
     Finally
       ' Resetting the flag also sets AbortRequested on every synch and flushes memory.
       SystemWorking = False
-      HideTraceFormMarshaller.Invoke()
+      FrmPopup.Invoke(HideTraceFormMarshaller)
     End Try
   End Sub
 
@@ -553,7 +553,7 @@ Partial Public Module Main
 
   Private Sub _Upload()
     Dim TraceListener As SydaRa.IO.Trace.HTMLTraceListener
-    ShowTraceFormMarshaller.Invoke()
+    FrmPopup.Invoke(ShowTraceFormMarshaller)
     Dim EmailMessenger As New EmailMessenger
     Dim PopupMessenger As New PopupMessenger
     Try
@@ -591,7 +591,7 @@ Partial Public Module Main
       End If
     Finally
       SystemWorking = False
-      HideTraceFormMarshaller.Invoke()
+      FrmPopup.Invoke(HideTraceFormMarshaller)
     End Try
   End Sub
 

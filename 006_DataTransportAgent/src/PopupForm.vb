@@ -16,8 +16,8 @@ Public Class PopupForm
     Private RegionPath As System.Drawing.Drawing2D.GraphicsPath
     Private BorderPen As Pen = New Pen(Color.Gray, 4)
     ''' <summary>
-    ''' Elapsed is raised on a pool thread unless SynchronizingObject is set, which is why opacity
-    ''' changes go through Invoke.
+    ''' Elapsed is raised on the popup's own thread (SynchronizingObject), where the form may be
+    ''' hidden.
     ''' </summary>
     Private WithEvents FadeOutTimer As New System.Timers.Timer(15000)
     Private SynchList As ArrayList
@@ -29,6 +29,7 @@ Public Class PopupForm
         InitializeComponent()
 
         'Add any initialization after the InitializeComponent() call
+        FadeOutTimer.SynchronizingObject = Me
 
         Me.SetStyle(ControlStyles.DoubleBuffer, True)
         ' Combined with double buffering, these avoid flicker while opacity changes; ResizeRedraw

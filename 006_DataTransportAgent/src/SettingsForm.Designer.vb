@@ -67,7 +67,7 @@ Partial Class SettingsForm
         Me.TxtPopupWidth = New System.Windows.Forms.TextBox
         Me.TabTransfer = New Crownwood.Magic.Controls.TabPage
         Me.TabLog = New Crownwood.Magic.Controls.TabPage
-        Me.LogDetails = New System.Windows.Forms.WebBrowser
+        Me.LogDetails = New AxSHDocVw.AxWebBrowser
         Me.DrpLogFiles = New System.Windows.Forms.ComboBox
         Me.BtnEmailLog = New System.Windows.Forms.Button
         Me.BtnCopyLogToClipboard = New System.Windows.Forms.Button
@@ -732,7 +732,7 @@ Partial Class SettingsForm
     Friend WithEvents CMClearMenu As System.Windows.Forms.ContextMenuStrip
     Friend WithEvents MIClearLog As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MIClearAllLogs As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents LogDetails As System.Windows.Forms.WebBrowser
+    Friend WithEvents LogDetails As AxSHDocVw.AxWebBrowser
     Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
     Friend WithEvents BtnSave As System.Windows.Forms.Button
     Friend WithEvents BtnCancel As System.Windows.Forms.Button

@@ -88,7 +88,11 @@ Public Class SkinsForm
                 Dim Name As String = System.IO.Path.GetFileNameWithoutExtension(Target)
                 BindSkins()
                 LstSkins.SelectedItem = Name
-                UseSkin(Name)
+                ' A skin that is refused is not kept.
+                If Not UseSkin(Name) Then
+                    System.IO.File.Delete(Target)
+                    BindSkins()
+                End If
             Catch ex As Exception
                 MsgBox("The skin could not be installed (" & ex.Message & ")", MsgBoxStyle.OkOnly, "Install Skin")
             End Try
@@ -101,23 +105,24 @@ Public Class SkinsForm
     End Sub
 
     ''' <summary>
-    ''' A skin that cannot be read is reported and not selected.
+    ''' A skin that cannot be read is reported and not selected (False).
     ''' </summary>
-    Private Sub UseSkin(ByVal Name As String)
+    Private Function UseSkin(ByVal Name As String) As Boolean
         Try
             If DataTransportAgentCommon.Skin.Load(Name, SkinDirectory().FullName, False) Is Nothing Then
                 Throw New Exception("the file holds no skin")
             End If
         Catch ex As Exception
             MsgBox("The skin '" & Name & "' could not be loaded (" & ex.Message & ")", MsgBoxStyle.OkOnly, "Skins")
-            Exit Sub
+            Return False
         End Try
         Settings.SetSetting(LocalSettings.Keys.SkinName, Name)
         ' The next read of CurrentSkin loads the selected skin.
         Main.CurrentSkin = Nothing
         LblInfo.Text = "The skin '" & Name & "' is now in use."
         RaiseEvent LoadSkin()
-    End Sub
+        Return True
+    End Function
 
     Private Sub BtnClose_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnClose.Click
         Me.Close()

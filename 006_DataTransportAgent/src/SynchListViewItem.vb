@@ -13,6 +13,8 @@ Public Class SynchListViewItem
   ''' worker threads arrive in order.
   ''' </summary>
   Public Sub SetStatus(Msg As String)
+    ' A closed console's row has nothing to show.
+    If SynchroForm.IsDisposed Then Return
     If SynchroForm.InvokeRequired Then
       SynchroForm.Invoke(SetStatusMarshaller, New Object() {Msg})
     Else
@@ -36,6 +38,7 @@ Public Class SynchListViewItem
   End Sub
 
   Public Sub SetDate(D As Date)
+    If SynchroForm.IsDisposed Then Return
     If SynchroForm.InvokeRequired Then
       SynchroForm.Invoke(SetDateMarshaller, New Object() {D})
     Else

@@ -630,7 +630,7 @@ Partial Class ViewSynchsForm
         Me.BtnGrpNew.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.BtnGrpNew.Location = New System.Drawing.Point(352, 4)
         Me.BtnGrpNew.Name = "BtnGrpNew"
-        Me.BtnGrpNew.Size = New System.Drawing.Size(80, 21)
+        Me.BtnGrpNew.Size = New System.Drawing.Size(80, 22)
         Me.BtnGrpNew.TabIndex = 23
         Me.BtnGrpNew.Text = "New Group"
         '
@@ -639,7 +639,7 @@ Partial Class ViewSynchsForm
         Me.BtnGrpHelp.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.BtnGrpHelp.Location = New System.Drawing.Point(436, 4)
         Me.BtnGrpHelp.Name = "BtnGrpHelp"
-        Me.BtnGrpHelp.Size = New System.Drawing.Size(80, 21)
+        Me.BtnGrpHelp.Size = New System.Drawing.Size(80, 22)
         Me.BtnGrpHelp.TabIndex = 20
         Me.BtnGrpHelp.Text = "Help"
         '
@@ -649,7 +649,7 @@ Partial Class ViewSynchsForm
         Me.BtnGrpClear.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.BtnGrpClear.Location = New System.Drawing.Point(268, 4)
         Me.BtnGrpClear.Name = "BtnGrpClear"
-        Me.BtnGrpClear.Size = New System.Drawing.Size(80, 21)
+        Me.BtnGrpClear.Size = New System.Drawing.Size(80, 22)
         Me.BtnGrpClear.TabIndex = 19
         Me.BtnGrpClear.Text = "Clear Group"
         '
@@ -667,7 +667,7 @@ Partial Class ViewSynchsForm
         Me.BtnGrpCancelEdit.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.BtnGrpCancelEdit.Location = New System.Drawing.Point(268, 4)
         Me.BtnGrpCancelEdit.Name = "BtnGrpCancelEdit"
-        Me.BtnGrpCancelEdit.Size = New System.Drawing.Size(80, 21)
+        Me.BtnGrpCancelEdit.Size = New System.Drawing.Size(80, 22)
         Me.BtnGrpCancelEdit.TabIndex = 22
         Me.BtnGrpCancelEdit.Text = "Cancel"
         '
@@ -676,7 +676,7 @@ Partial Class ViewSynchsForm
         Me.BtnGrpSave.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.BtnGrpSave.Location = New System.Drawing.Point(184, 4)
         Me.BtnGrpSave.Name = "BtnGrpSave"
-        Me.BtnGrpSave.Size = New System.Drawing.Size(80, 21)
+        Me.BtnGrpSave.Size = New System.Drawing.Size(80, 22)
         Me.BtnGrpSave.TabIndex = 21
         Me.BtnGrpSave.Text = "Save Group"
         '
@@ -686,7 +686,7 @@ Partial Class ViewSynchsForm
         Me.BtnGrpEdit.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.BtnGrpEdit.Location = New System.Drawing.Point(184, 4)
         Me.BtnGrpEdit.Name = "BtnGrpEdit"
-        Me.BtnGrpEdit.Size = New System.Drawing.Size(80, 21)
+        Me.BtnGrpEdit.Size = New System.Drawing.Size(80, 22)
         Me.BtnGrpEdit.TabIndex = 18
         Me.BtnGrpEdit.Text = "Edit Group"
         '

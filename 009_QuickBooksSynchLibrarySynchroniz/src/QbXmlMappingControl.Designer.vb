@@ -31,7 +31,7 @@ Partial Class QbXmlMappingControl
       Me.BtnEdit.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
       Me.BtnEdit.Location = New System.Drawing.Point(256, 4)
       Me.BtnEdit.Name = "BtnEdit"
-      Me.BtnEdit.Size = New System.Drawing.Size(52, 20)
+      Me.BtnEdit.Size = New System.Drawing.Size(52, 22)
       Me.BtnEdit.TabIndex = 6
       Me.BtnEdit.Text = "Edit"
       '
@@ -40,7 +40,7 @@ Partial Class QbXmlMappingControl
       Me.BtnDelete.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
       Me.BtnDelete.Location = New System.Drawing.Point(204, 4)
       Me.BtnDelete.Name = "BtnDelete"
-      Me.BtnDelete.Size = New System.Drawing.Size(48, 20)
+      Me.BtnDelete.Size = New System.Drawing.Size(48, 22)
       Me.BtnDelete.TabIndex = 7
       Me.BtnDelete.Text = "Delete"
       '

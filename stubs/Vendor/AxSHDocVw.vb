@@ -1,7 +1,8 @@
 ' Stand-in for the Internet Explorer browser control (the ActiveX wrapper AxSHDocVw.AxWebBrowser and
 ' the mshtml document types), which no package registry serves and which cannot run under Mono.
-' It is a plain read-only text box that shows the HTML given to the document body as text, with
-' only the members that AboutForm and PopupForm use. It renders no HTML layout.
+' It is a plain read-only text box that shows the HTML given to the document body, or the page
+' it opens, as text, with only the members that AboutForm, PopupForm and SettingsForm (its
+' Activity Log, in place of the Windows Forms WebBrowser) use. It renders no HTML layout.
 Imports System.Text.RegularExpressions
 
 Namespace AxSHDocVw
@@ -11,6 +12,7 @@ Namespace AxSHDocVw
         Implements System.ComponentModel.ISupportInitialize
 
         Private _Document As mshtml.HTMLDocument
+        Private _DocumentText As String = ""
 
         Public Sub New()
             [ReadOnly] = True
@@ -28,6 +30,27 @@ Namespace AxSHDocVw
 
         ''' <summary>The saved state of the ActiveX control from the form's resources. Nothing here uses it.</summary>
         Public Property OcxState As System.Windows.Forms.AxHost.State
+
+        ''' <summary>Kept only: nothing can be dropped on the text box.</summary>
+        Public Property AllowWebBrowserDrop As Boolean
+
+        ''' <summary>Opens a page on disk: its HTML becomes DocumentText, shown as text.</summary>
+        Public WriteOnly Property Url() As Uri
+            Set(ByVal Value As Uri)
+                ' The page may still be open for writing, as a log is.
+                Using Reader As New IO.StreamReader(New IO.FileStream(Value.LocalPath, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite Or IO.FileShare.Delete))
+                    _DocumentText = Reader.ReadToEnd
+                End Using
+                Text = ToPlainText(_DocumentText)
+            End Set
+        End Property
+
+        ''' <summary>The HTML of the page opened by Url.</summary>
+        Public ReadOnly Property DocumentText() As String
+            Get
+                Return _DocumentText
+            End Get
+        End Property
 
         ''' <summary>
         ''' Opens a page. Only "about:blank" is served: it gives a new empty document, whose body
@@ -65,11 +88,13 @@ Namespace AxSHDocVw
         End Sub
 
         ''' <summary>
-        ''' HTML as text: runs of white space become one space, line and block tags begin a new
-        ''' line, list items get a bullet, other tags are dropped and entities decoded.
+        ''' HTML as text: runs of white space become one space, the head, styles and scripts are
+        ''' left out, line and block tags begin a new line, list items get a bullet, other tags
+        ''' are dropped and entities decoded.
         ''' </summary>
         Friend Shared Function ToPlainText(ByVal HTML As String) As String
             Dim T As String = Regex.Replace(If(HTML, ""), "\s+", " ")
+            T = Regex.Replace(T, "<(head|style|script)\b.*?</\1\s*>", "", RegexOptions.IgnoreCase)
             T = Regex.Replace(T, "<li\b[^>]*>", vbLf & ChrW(&H2022) & " ", RegexOptions.IgnoreCase)
             T = Regex.Replace(T, "<(br|hr|p|div|tr|h[1-6]|ul|ol|table)\b[^>]*>|</(p|div|tr|h[1-6]|ul|ol|li|table)\s*>", vbLf, RegexOptions.IgnoreCase)
             T = Regex.Replace(T, "<[^>]*>", "")

@@ -119,6 +119,36 @@ Public Class ConsoleTests
     End Sub
 
     <Fact>
+    Public Sub AClosedConsoleLeavesTheNextRunsGoing()
+        Dim A As SynchronizeFiles = AddTransport("First")
+        OpenConsole().Close()
+        ' The rows of the closed console are still bound to the transport when a new console runs it.
+        Dim F As ViewSynchsForm = OpenConsole()
+        SelectOnly(F, A)
+        RunAndWait(Sub() Click(F, "MIRunNow"))
+        Assert.True(Copied(A))
+        Assert.Equal("Idle", Rows(F)(0).SubItems(4).Text)
+    End Sub
+
+    <Fact>
+    Public Sub ACopyOfAReferencedTransportGetsAFolderOfItsOwn()
+        Dim A As SynchronizeFiles = AddTransport("First")
+        Dim Original As String = File.ReadAllText(A.StoragePathOnDisk)
+        ' As Copy makes it once the licence allows it (the plain skin refuses Copy itself).
+        Dim Copy As SynchronizeBase = Reload(A)
+        Copy.ResetProperties()
+        Copy.Name = "Copy of First"
+        Copy.SaveToDisk()
+        Try
+            Assert.False(Copy.IsReferencedSynch)
+            Assert.NotEqual(Path.GetDirectoryName(A.StoragePathOnDisk), Path.GetDirectoryName(Copy.StoragePathOnDisk))
+            Assert.Equal(Original, File.ReadAllText(A.StoragePathOnDisk))
+        Finally
+            Directory.Delete(Path.GetDirectoryName(Copy.StoragePathOnDisk), True)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ReferencedFoldersAreSavedAndLoaded()
         Dim A As SynchronizeFiles = AddTransport("Referenced one")
         Dim Missing As String = Path.Combine(Root, "gone")

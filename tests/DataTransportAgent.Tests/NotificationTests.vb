@@ -176,6 +176,50 @@ Public Class NotificationTests
     End Sub
 
     <Fact>
+    Public Sub APopupLeftAloneFadesOutAndTheNextRunShowsItAgain()
+        Dim A As SynchronizeFiles = AddTransport("First")
+        A.ShowPopup = True
+        A.ForceSynch = True
+        ' It fades out after 15 seconds; here after half a second.
+        Dim FadeOutTimer As System.Timers.Timer = Member(Of System.Timers.Timer)(Popup, "FadeOutTimer")
+        FadeOutTimer.Interval = 500
+        Try
+            Run()
+            Assert.True(Popup.Visible)
+            Assert.True(WaitFor(Function() Not Popup.Visible, 10))
+            File.WriteAllText(Path.Combine(A.SourceDirectory, "b.txt"), "b")
+            A.ForceSynch = True
+            Run()
+            Assert.True(Popup.Visible)
+        Finally
+            FadeOutTimer.Interval = 15000
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ARunWithTheTraceWindowOnShowsItAndEnds()
+        Using Config As New AppSettingsForm
+            Member(Of CheckBox)(Config, "ChkShowTraceForm").Checked = True
+            Click(Config, "BtnSave")
+        End Using
+        Dim A As SynchronizeFiles = AddTransport("First")
+        For N As Integer = 1 To 150
+            File.WriteAllText(Path.Combine(A.SourceDirectory, "f" & N & ".txt"), CStr(N))
+        Next
+        Dim F As ViewSynchsForm = OpenConsole()
+        SelectOnly(F, A)
+        ' The trace window is made on this, the UI thread, as every window is.
+        Dim Shown As Boolean = False
+        Click(F, "MIRunNow")
+        Assert.True(WaitFor(Function()
+                                Shown = Shown OrElse Application.OpenForms.OfType(Of TraceForm).Any(Function(T) Not T.InvokeRequired)
+                                Return Not Main.SystemWorking
+                            End Function))
+        Assert.True(Shown)
+        Assert.Equal(151, Directory.GetFiles(A.DestinationDirectory).Length)
+    End Sub
+
+    <Fact>
     Public Sub AnErrorIsMailedToTheAdministratorOnceAndListedInTheErrorLog()
         Using Smtp As New SmtpHost
             ConfigureMail(Smtp.Port, Admin:="admin@example.test")
@@ -261,6 +305,7 @@ Public Class NotificationTests
                         End Sub,
                         TypeIn("admin@example.test"))
             Assert.Equal("admin@example.test", Smtp.Received(3)(2).Header("To"))
+            Assert.Contains("Synchronizing First", Smtp.Received(3)(2).Body)
             Assert.Equal("admin@example.test", Main.Settings.GetSetting(LocalSettings.Keys.LastLogFileEmailedTo, ""))
         End Using
     End Sub

@@ -32,7 +32,7 @@ Partial Class DBMappingControl
         Me.BtnEdit.Anchor = System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right
         Me.BtnEdit.Location = New System.Drawing.Point(256, 4)
         Me.BtnEdit.Name = "BtnEdit"
-        Me.BtnEdit.Size = New System.Drawing.Size(52, 20)
+        Me.BtnEdit.Size = New System.Drawing.Size(52, 22)
         Me.BtnEdit.TabIndex = 6
         Me.BtnEdit.Text = "Edit"
         '
@@ -41,7 +41,7 @@ Partial Class DBMappingControl
         Me.BtnDelete.Anchor = System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right
         Me.BtnDelete.Location = New System.Drawing.Point(204, 4)
         Me.BtnDelete.Name = "BtnDelete"
-        Me.BtnDelete.Size = New System.Drawing.Size(48, 20)
+        Me.BtnDelete.Size = New System.Drawing.Size(48, 22)
         Me.BtnDelete.TabIndex = 7
         Me.BtnDelete.Text = "Delete"
         '
