@@ -72,26 +72,11 @@ Public Class SelectRegexForm
             Exit Sub
         End If
 
-        ' A control rejects a second binding on the same property, so the previous item's bindings
-        ' are removed before rebinding.
-        Dim B As Binding
-        B = TxtExpression.DataBindings("Text")
-        If Not B Is Nothing Then
-            TxtExpression.DataBindings.Remove(B)
-        End If
-        B = TxtDescription.DataBindings("Text")
-        If Not B Is Nothing Then
-            TxtDescription.DataBindings.Remove(B)
-        End If
-        B = TxtReplace.DataBindings("Text")
-        If Not B Is Nothing Then
-            TxtReplace.DataBindings.Remove(B)
-        End If
-
-        TxtExpression.DataBindings.Add(New Binding("Text", R, "Expression"))
-        TxtDescription.DataBindings.Add(New Binding("Text", R, "Description"))
-        TxtReplace.DataBindings.Add(New Binding("Text", R, "Replacement"))
-        ' Save writes whichever item was bound last.
+        ' The boxes show the item; Save copies them back to it, so an edit reaches no other item.
+        TxtExpression.Text = R.Expression
+        TxtDescription.Text = R.Description
+        TxtReplace.Text = R.Replacement
+        ' Save writes whichever item was loaded last.
         CurrentRegEx = R
     End Sub
     Private Sub BtnNew_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnNew.Click
@@ -106,7 +91,7 @@ Public Class SelectRegexForm
             MsgBox("Please select the item to edit, or click the New button to create a new regular expression for this library", , "RegEx Library")
             Exit Sub
         End If
-        ' The selected item is already bound by the selection change, so Edit only needs to show
+        ' The selected item is already loaded by the selection change, so Edit only needs to show
         ' the panel.
         PHCreate.BringToFront()
     End Sub
@@ -151,6 +136,9 @@ Public Class SelectRegexForm
         End If
 
         Try
+            CurrentRegEx.Expression = TxtExpression.Text
+            CurrentRegEx.Description = TxtDescription.Text
+            CurrentRegEx.Replacement = TxtReplace.Text
             CurrentRegEx.SaveToDisk()
             PHSelect.BringToFront()
             ' A new item is appended and selected. An edited one is removed and reinserted at its

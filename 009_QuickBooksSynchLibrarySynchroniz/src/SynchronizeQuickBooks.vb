@@ -382,9 +382,10 @@ Public Class SynchronizeQuickBooks
         oTable.TableName = Mapping.TableName
         If Mapping.Where <> "" Then
             Try
-                ' The filter is applied only to DefaultView. The rows of the returned table are
-                ' unchanged.
+                ' The returned table holds only the rows that pass the filter: a view's filter
+                ' would not hold once the table is added to the caller's DataSet.
                 oTable.DefaultView.RowFilter = Mapping.Where
+                oTable = oTable.DefaultView.ToTable()
             Catch ex As Exception
                 Trace.WriteLine("The filter '" & Mapping.Where & "' could not be applied to the QuickBooks response: " & Mapping.Where & "'", "error")
                 Exit Function

@@ -61,7 +61,7 @@ Namespace SydaRa.DB
             If ZeroIsNull AndAlso Value = 0 Then
                 Add(Name, "NULL")
             Else
-                Add(Name, Value.ToString("R", CultureInfo.InvariantCulture))
+                Add(Name, Value.ToString("G15", CultureInfo.InvariantCulture))
             End If
         End Sub
 

@@ -22,6 +22,11 @@ Namespace Crownwood.Magic.Controls
                 Alignment = If(Value, System.Windows.Forms.TabAlignment.Top, System.Windows.Forms.TabAlignment.Bottom)
             End Set
         End Property
+
+        ''' <summary>Entering a tab control that has no pages yet does nothing (there is no page to select).</summary>
+        Protected Overrides Sub OnEnter(ByVal e As EventArgs)
+            If TabCount > 0 Then MyBase.OnEnter(e)
+        End Sub
     End Class
 
     Public Class TabPage

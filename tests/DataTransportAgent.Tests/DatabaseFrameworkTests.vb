@@ -11,11 +11,12 @@ Public Class DatabaseFrameworkTests
         U.AddField("Sold", New Date(2024, 1, 5), "dd-MM-yyyy")
         U.AddField("Paid", Date.MinValue, "dd-MM-yyyy")
         U.AddField("Tax", 0.0, True)
-        U.AddField("Qty", 2.5, False)
+        ' A sum such as 2.97 + 0.37 is written as the number it stands for, with no float noise.
+        U.AddField("Qty", 2.97 + 0.37, False)
         U.AddField("Done", True)
-        Assert.Equal("insert into T (Name, Sold, Paid, Tax, Qty, Done) values ('O''Brien', '05-01-2024', NULL, NULL, 2.5, True)", U.InsertSQL)
+        Assert.Equal("insert into T (Name, Sold, Paid, Tax, Qty, Done) values ('O''Brien', '05-01-2024', NULL, NULL, 3.34, True)", U.InsertSQL)
         U.WhereClause = "Id=1"
-        Assert.Equal("update T set Name='O''Brien', Sold='05-01-2024', Paid=NULL, Tax=NULL, Qty=2.5, Done=True where Id=1", U.UpdateSQL)
+        Assert.Equal("update T set Name='O''Brien', Sold='05-01-2024', Paid=NULL, Tax=NULL, Qty=3.34, Done=True where Id=1", U.UpdateSQL)
         ' Without the empty-date rule, Date.MinValue is a date like any other.
         Dim Kept As New DBUpdater("T", "", "#", False)
         Kept.AddField("W", Date.MinValue, "yyyy MM d HH:mm:ss")

@@ -279,6 +279,59 @@ Public Class FileTransportTests
         Assert.Equal({"new.txt|Modified", "old.txt|Deleted"}, Shown.Value.Select(Function(I) Path.GetFileName(I.Split("|"c)(0)) & "|" & I.Split("|"c)(1)).OrderBy(Function(I) I).ToArray())
     End Sub
 
+    ''' <summary>A starting folder in capitals is taken off the names as any other, and a refused
+    ''' login stops the run before a local copy is deleted.</summary>
+    <Fact>
+    Public Sub FtpDownloadFromACapitalisedFolderKeepsTheLocalFilesWhenTheLoginIsRefused()
+        Write("q1.txt", "q1", Path.Combine(Root, "ftp", "Reports"))
+        Dim Port As Integer = StartFtpServer(Path.Combine(Root, "ftp"))
+        Dim S As FTPDownload.FTPDownload = NewSynch(Of FTPDownload.FTPDownload)()
+        EditSettings(S, Sub(C)
+                            Find(Of TextBox)(C, "TxtDestinationDirectory").Text = Dest
+                            Pick(C, "DrpFiles", "All files")
+                            Find(Of CheckBox)(C, "ChkSynchronizeDeletions").Checked = True
+                            SetFtp(C, Port, "/Reports")
+                        End Sub)
+        S.SynchronizeAndUpdate()
+        Assert.Equal("q1", File.ReadAllText(Path.Combine(Dest, "q1.txt")))
+
+        S.Password = "wrong"
+        Dim Result As String = ""
+        AddHandler S.SynchComplete, Sub(X, Success, Msg) Result = Msg
+        S.SynchronizeAndUpdate()
+        Assert.StartsWith("The files could not be synchronized", Result)
+        Assert.True(File.Exists(Path.Combine(Dest, "q1.txt")))
+    End Sub
+
+    ''' <summary>The regex library: two items made one after the other keep their own expressions.</summary>
+    <Fact>
+    Public Sub TheRegexLibraryKeepsEachItemsOwnExpression()
+        Dim Id As String = Guid.NewGuid.ToString("N").Substring(0, 8)
+        Dim Picked As RegexLibraryItem = Nothing
+        Using F As New SelectRegexForm(Sub(R) Picked = R, RegexLibraryItem.RegexTypes.FileNameRecognition)
+            F.Show()
+            Dim Drp As ComboBox = Find(Of ComboBox)(F, "DrpExpressions")
+            Try
+                For Each Item As String() In {New String() {"Monthly reports " & Id, "report_\d{4}_\d{2}\.csv$"}, New String() {"Text files " & Id, "\.txt$"}}
+                    Click(F, "BtnNew")
+                    Find(Of TextBox)(F, "TxtDescription").Text = Item(0)
+                    Find(Of TextBox)(F, "TxtExpression").Text = Item(1)
+                    ' A refusal to save is closed and shows as a missing item.
+                    WithDialogs(Sub() Click(F, "BtnSave"))
+                Next
+                Dim Made As RegexLibraryItem() = Drp.Items.Cast(Of RegexLibraryItem).Where(Function(R) R.Description.EndsWith(Id)).ToArray
+                Assert.Equal({"report_\d{4}_\d{2}\.csv$", "\.txt$"}, Made.Select(Function(R) R.Expression).ToArray)
+                Drp.SelectedItem = Made(0)
+                Assert.Equal("report_\d{4}_\d{2}\.csv$", Picked.Expression)
+                Assert.Equal("report_\d{4}_\d{2}\.csv$", Find(Of TextBox)(F, "TxtExpression").Text)
+            Finally
+                For Each R As RegexLibraryItem In Drp.Items.Cast(Of RegexLibraryItem).Where(Function(X) X.Description.EndsWith(Id)).ToList
+                    R.DeleteFromDisk()
+                Next
+            End Try
+        End Using
+    End Sub
+
     ''' <summary>"View Selected Files" lists what a regular expression excludes, the library button
     ''' opens the regex library, and the transport copies the same selection.</summary>
     <Fact>

@@ -100,6 +100,15 @@ Public Class QuickBooksTests
     End Sub
 
     <Fact>
+    Public Sub AMappingsFilterHoldsBackTheRowsItExcludes()
+        WriteCompany(Date.Now.AddHours(-1), Customer("C1", "Alpha"), Customer("C2", "Beta"), Customer("C3", "Anvil"))
+        Dim M As QbXmlMapping = NewMapping("Customers", CUSTOMER_QUERY, "CustomerRet", "ListID")
+        M.Where = "Name LIKE 'A*'"
+        NewSynch(M).SynchronizeAndUpdate()
+        Assert.Equal({"Alpha", "Anvil"}, Sent("Customers_Table1_Batch1.xml", "Name"))
+    End Sub
+
+    <Fact>
     Public Sub AnUnchangedCompanyFileSkipsTheRun()
         Dim WhenChanged As Date = Date.Now.AddHours(-1)
         WriteCompany(WhenChanged, Customer("C1", "Alpha"))

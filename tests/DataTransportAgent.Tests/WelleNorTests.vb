@@ -173,6 +173,26 @@ Public Class WelleNorTests
         Assert.Equal({"WN42", "WN43"}, Sent.Rows.Cast(Of DataRow).Select(Function(R) R("invoicenumber").ToString()).OrderBy(Function(N) N).ToArray())
     End Sub
 
+    ''' <summary>
+    ''' The sale-ID job reaches MYOB only with the invoices that SQL Server's GetInvoicesPendingSaleID
+    ''' gives, and no SQL Server runs here: what runs is each connection it needs, in turn.
+    ''' </summary>
+    <Fact>
+    Public Sub TheSaleIdJobStopsAtEachConnectionItLacks()
+        Dim S As New SynchronizeSaleID.SynchronizeSaleID
+        S.StorageFolderOnDiskOverride = NewTransportFolder()
+        Using Traced As New TraceCapture
+            S.SynchronizeAndUpdate()
+            Assert.True(Traced.Has("error: No MYOB connection string has been specified"))
+            S.MYOBConnectionString = NewMyob()
+            S.SynchronizeAndUpdate()
+            Assert.True(Traced.Has("error: No SQL connection string has been specified"))
+            S.SqlConnectionString = "Server=127.0.0.1," & FreePort() & ";Database=BRITEVIA;User Id=dta;Password=x;Connect Timeout=5"
+            S.SynchronizeAndUpdate()
+            Assert.True(Traced.Has("error: The SQL connection could not be opened"))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub TheSettingsControlsShowAndSaveTheSettings()
         Dim Inv As New SynchronizeInvoices.SynchronizeInvoices

@@ -130,7 +130,7 @@ Public Class FTPDownload
         ' index of 1 and leaves "/sub".
         Dim cdir As String = FTP.GetWorkingDirectory
         Dim i As Integer
-        i = cdir.ToLower.IndexOf(StartingDirectory.Replace("\", "/"))
+        i = cdir.ToLower.IndexOf(StartingDirectory.Replace("\", "/").ToLower)
         If i <> -1 Then
           cdir = cdir.Substring(i + StartingDirectory.Length)
         End If
@@ -353,7 +353,7 @@ Public Class FTPDownload
         End If
       Next
     Catch ex As Exception
-      Trace.WriteLine("The files could not be synchronized (" & ex.Message & ")", "error")
+      Throw New Exception("The files could not be synchronized (" & ex.Message & ")")
     Finally
       MappingDB.CloseConnection()
     End Try
