@@ -584,26 +584,7 @@ Public Class ViewSynchsForm
             ' check groups
             If Item.SynchName = SynchName AndAlso (SynchGroup = "" Or SynchGroup = Item.GroupName) Then
                 ' found item - make sure synch allowed
-                If Not CurrentSkin.CanCreateSynch(Item.GetType) Then
-                    If MsgBox("The Data Transport Agent engine offers an unlimited range of options for registered users.  To find out more about registering or to check our free template library, please visit http://www.vendor.example" & vbCrLf & vbCrLf & "Would you like to check the website now?", MsgBoxStyle.YesNo, ApplicationName) = MsgBoxResult.Yes Then
-                        System.Diagnostics.Process.Start("http://www.vendor.example/datatransportagent")
-                    End If
-                    Exit Sub
-                End If
-
-                Dim ItemCount As Integer = 0
-                For Each Synchronizer As SynchronizeBase In CurrentSynchs("create new synch")
-                    If Synchronizer.GetType Is Item.GetType Then ItemCount += 1
-                Next
-                Dim MaxAllowed As Integer = CurrentSkin.GetMaximumSynchsForType(Item.GetType)
-                ' MaxAllowed is the total per type: with a limit of 3 and three of this type
-                ' existing, a fourth is refused.
-                If ItemCount >= MaxAllowed Then
-                    If MsgBox("Congratulations, you have created the maximum number of items (" & MaxAllowed & ") available for this licence.  To find out more about registering or to check our free template library, please visit http://www.vendor.example" & vbCrLf & vbCrLf & "Would you like to check the website now?", MsgBoxStyle.YesNo, ApplicationName) = MsgBoxResult.Yes Then
-                        System.Diagnostics.Process.Start("http://www.vendor.example/datatransportagent")
-                    End If
-                    Exit Sub
-                End If
+                If Not LicenceAllowsNewSynch(Item.GetType, "create new synch") Then Exit Sub
 
                 Dim NewSynch As SynchronizeBase
                 Try
@@ -974,6 +955,34 @@ Public Class ViewSynchsForm
 
 
     ''' <summary>
+    ''' The licence checks for a new item of this type (created or copied): the type must be allowed,
+    ''' and under its count. A refusal offers the website and gives False.
+    ''' </summary>
+    Private Function LicenceAllowsNewSynch(ByVal SynchType As Type, ByVal Caller As String) As Boolean
+        If Not CurrentSkin.CanCreateSynch(SynchType) Then
+            If MsgBox("The Data Transport Agent engine offers an unlimited range of options for registered users.  To find out more about registering or to check our free template library, please visit http://www.vendor.example" & vbCrLf & vbCrLf & "Would you like to check the website now?", MsgBoxStyle.YesNo, ApplicationName) = MsgBoxResult.Yes Then
+                System.Diagnostics.Process.Start("http://www.vendor.example/datatransportagent")
+            End If
+            Return False
+        End If
+
+        Dim ItemCount As Integer = 0
+        For Each Synchronizer As SynchronizeBase In CurrentSynchs(Caller)
+            If Synchronizer.GetType Is SynchType Then ItemCount += 1
+        Next
+        Dim MaxAllowed As Integer = CurrentSkin.GetMaximumSynchsForType(SynchType)
+        ' MaxAllowed is the total per type: with a limit of 3 and three of this type
+        ' existing, a fourth is refused.
+        If ItemCount >= MaxAllowed Then
+            If MsgBox("Congratulations, you have created the maximum number of items (" & MaxAllowed & ") available for this licence.  To find out more about registering or to check our free template library, please visit http://www.vendor.example" & vbCrLf & vbCrLf & "Would you like to check the website now?", MsgBoxStyle.YesNo, ApplicationName) = MsgBoxResult.Yes Then
+                System.Diagnostics.Process.Start("http://www.vendor.example/datatransportagent")
+            End If
+            Return False
+        End If
+        Return True
+    End Function
+
+    ''' <summary>
     ''' Copies the selected transport as a new one, under the same licence checks as a new item.
     ''' The copy is read back from the saved file rather than cloned in memory, so it shares
     ''' neither the original's event handlers nor its open mapping database.
@@ -982,23 +991,7 @@ Public Class ViewSynchsForm
         If Me.LstSynchs.SelectedItems.Count <> 1 Then Exit Sub
         If Not AlertSystemWorkingMsg() Then Exit Sub
         Dim Synch As SynchronizeBase = Me.LstSynchs.SelectedItems(0).Tag
-        If Not CurrentSkin.CanCreateSynch(Synch.GetType) Then
-            If MsgBox("The Data Transport Agent engine offers an unlimited range of options for registered users.  To find out more about registering or to check our free template library, please visit http://www.vendor.example" & vbCrLf & vbCrLf & "Would you like to check the website now?", MsgBoxStyle.YesNo, ApplicationName) = MsgBoxResult.Yes Then
-                System.Diagnostics.Process.Start("http://www.vendor.example/datatransportagent")
-            End If
-            Exit Sub
-        End If
-        Dim ItemCount As Integer = 0
-        For Each Synchronizer As SynchronizeBase In CurrentSynchs("copy synch")
-            If Synchronizer.GetType Is Synch.GetType Then ItemCount += 1
-        Next
-        Dim MaxAllowed As Integer = CurrentSkin.GetMaximumSynchsForType(Synch.GetType)
-        If ItemCount >= MaxAllowed Then
-            If MsgBox("Congratulations, you have created the maximum number of items (" & MaxAllowed & ") available for this licence.  To find out more about registering or to check our free template library, please visit http://www.vendor.example" & vbCrLf & vbCrLf & "Would you like to check the website now?", MsgBoxStyle.YesNo, ApplicationName) = MsgBoxResult.Yes Then
-                System.Diagnostics.Process.Start("http://www.vendor.example/datatransportagent")
-            End If
-            Exit Sub
-        End If
+        If Not LicenceAllowsNewSynch(Synch.GetType, "copy synch") Then Exit Sub
 
         Try
             Cursor.Current = Cursors.WaitCursor
