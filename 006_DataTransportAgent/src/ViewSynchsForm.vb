@@ -113,6 +113,8 @@ Public Class ViewSynchsForm
     End Sub
 
     Public Sub UpdateSingleSynchStatus(ByVal Msg As String)
+        ' A closed console has nothing to show.
+        If Me.IsDisposed Then Return
         If Me.InvokeRequired Then
             Me.Invoke(UpdateSingleSynchStatusMarshaller, New Object() {Msg})
         Else
@@ -132,6 +134,7 @@ Public Class ViewSynchsForm
     End Sub
 
     Public Sub UpdateSingleSynchDate(ByVal D As Date)
+        If Me.IsDisposed Then Return
         If Me.InvokeRequired Then
             Me.Invoke(UpdateSingleSynchDateMarshaller, New Object() {D})
         Else

@@ -259,6 +259,9 @@ Public Class SynchronizeQuickBooks
                 DBSynch.ResetTableToDeleted(oMapping.TableName, True)
                 'Retreive the data on the QuickBooks
                 Dim d As DataSet = SynchronizeMapping(oMapping)
+                ' A mapping that gave no table was not read, so its flags are cleared as an aborted scan's
+                ' would be, and no deletes are sent for it.
+                If d.Tables.Count = 0 Then DBSynch.ResetTableToDeleted(oMapping.TableName, False)
                 'Update the log
                 Dim iMonthCounter As Integer = 0
                 For Each qbtable As DataTable In d.Tables
@@ -387,7 +390,7 @@ Public Class SynchronizeQuickBooks
                 oTable.DefaultView.RowFilter = Mapping.Where
                 oTable = oTable.DefaultView.ToTable()
             Catch ex As Exception
-                Trace.WriteLine("The filter '" & Mapping.Where & "' could not be applied to the QuickBooks response: " & Mapping.Where & "'", "error")
+                Trace.WriteLine("The filter '" & Mapping.Where & "' could not be applied to the QuickBooks response: " & ex.Message, "error")
                 Exit Function
             End Try
         End If

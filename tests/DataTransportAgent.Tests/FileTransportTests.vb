@@ -280,7 +280,7 @@ Public Class FileTransportTests
     End Sub
 
     ''' <summary>A starting folder in capitals is taken off the names as any other, and a refused
-    ''' login stops the run before a local copy is deleted.</summary>
+    ''' login stops the run and leaves nothing for a Transport to delete.</summary>
     <Fact>
     Public Sub FtpDownloadFromACapitalisedFolderKeepsTheLocalFilesWhenTheLoginIsRefused()
         Write("q1.txt", "q1", Path.Combine(Root, "ftp", "Reports"))
@@ -300,6 +300,9 @@ Public Class FileTransportTests
         AddHandler S.SynchComplete, Sub(X, Success, Msg) Result = Msg
         S.SynchronizeAndUpdate()
         Assert.StartsWith("The files could not be synchronized", Result)
+        Assert.True(File.Exists(Path.Combine(Dest, "q1.txt")))
+        ' The refused read flags nothing as deleted, so a Transport keeps the local copy.
+        S.Transport()
         Assert.True(File.Exists(Path.Combine(Dest, "q1.txt")))
     End Sub
 

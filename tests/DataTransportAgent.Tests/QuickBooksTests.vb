@@ -85,6 +85,11 @@ Public Class QuickBooksTests
         S.SynchronizeAndUpdate()
         Assert.Equal({"Beta Ltd"}, Sent("Customers_Table1_Batch1.xml", "Name"))
         ' The removed customer went to the service as a deletion, and so left the change log.
+        Assert.Equal({"C1", "C2"}, LoggedCustomers())
+    End Sub
+
+    ''' <summary>The keys in the change log of the Customers mapping, sorted.</summary>
+    Private Function LoggedCustomers() As String()
         Dim Log As New SydaRa.DB.MSAccess(IO.Path.Combine(SynchFolder, "SynchMappings.mdb"))
         Log.OpenConnection()
         Try
@@ -93,10 +98,26 @@ Public Class QuickBooksTests
                 Keys.Add(CStr(R(0)))
             Next
             Keys.Sort()
-            Assert.Equal({"C1", "C2"}, Keys.ToArray)
+            Return Keys.ToArray
         Finally
             Log.CloseConnection()
         End Try
+    End Function
+
+    <Fact>
+    Public Sub ARunWhoseFilterIsRefusedSendsNoDeletes()
+        WriteCompany(Date.Now.AddHours(-2), Customer("C1", "Alpha"), Customer("C2", "Beta"), Customer("C3", "Gamma"))
+        Dim M As QbXmlMapping = NewMapping("Customers", CUSTOMER_QUERY, "CustomerRet", "ListID")
+        Dim S As SynchronizeQuickBooks = NewSynch(M)
+        S.SynchronizeAndUpdate()
+        IO.File.Delete(IO.Path.Combine(OutFolder, "Customers_Table1_Batch1.xml"))
+
+        ' QuickBooks fields arrive as text, so a numeric comparison is refused.
+        M.Where = "Name >= 100"
+        WriteCompany(Date.Now.AddHours(-1), Customer("C1", "Alpha"), Customer("C2", "Beta"), Customer("C3", "Gamma"))
+        S.SynchronizeAndUpdate()
+        Assert.Empty(IO.Directory.GetFiles(OutFolder))
+        Assert.Equal({"C1", "C2", "C3"}, LoggedCustomers())
     End Sub
 
     <Fact>

@@ -507,6 +507,8 @@ Public Class SynchronizeFiles
       Next
 
     Catch ex As Exception
+      ' A failed scan leaves files flagged as an aborted one would, so the flags are cleared the same way.
+      If SynchronizeDeletedFilesFromSource Then ResetTableToDeleted(False)
       Throw New Exception("The files could not be synchronized (" & ex.Message & ")")
     Finally
       MappingDB.CloseConnection()
