@@ -100,6 +100,9 @@ Public Class WebTransportTests
         File.Delete(Path.Combine(Site, "prices.htm"))
         Assert.False(Run(Synch))
         Assert.Equal("", Synch.GetHtmlForPopup())
+        ' The failed run leaves the last result in place, so the page back as it was is no change.
+        File.WriteAllText(Path.Combine(Site, "prices.htm"), "<span class=""price"">10</span><span class=""price"">20</span>")
+        Assert.False(Run(Synch))
     End Sub
     <Fact>
     Public Sub RssFeed_ShowsTheHeaderAndOnlyTheFirstItems()

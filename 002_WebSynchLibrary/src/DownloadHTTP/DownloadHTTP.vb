@@ -225,6 +225,7 @@ Public Class DownloadHTTP
     Public Overrides Sub CleanUp()
         ' This must run after the result has been checked and reported. It replaces the baseline,
         ' so a later ResultsAreSignificant call in the same run would compare equal.
+        If DownloadedHTML = "" Then Exit Sub
         If LastDownloadedHTML <> DownloadedHTML Then UserHasAcknowledgedResult = False
         LastDownloadedHTML = DownloadedHTML
 
@@ -240,6 +241,7 @@ Public Class DownloadHTTP
             Dim MatchesFound As Integer = 0
             Dim re As New Regex(EmailRegexInput, RegexOptions)
             For Each m As Match In re.Matches(FullHTML)
+                If LimitRegexItems > 0 AndAlso MatchesFound >= LimitRegexItems Then Exit For
                 MatchesFound += 1
 
                 If EmailRegexReplace = "" Then
