@@ -124,8 +124,9 @@ Public Class SettingsControl
         Dim FB As FolderBrowserDialog
         Try
             FB = New FolderBrowserDialog
-            FB.ShowDialog()
-            TxtDestinationDirectory.Text = FB.SelectedPath
+            If FB.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                TxtDestinationDirectory.Text = FB.SelectedPath
+            End If
 
         Catch ex As Exception
             MsgBox("Your folder could not be loaded. Please type it in manually", , "Settings")
