@@ -144,7 +144,7 @@ Public Class Engine
 
         Try
             Path = System.IO.Path.GetDirectoryName(FileName)
-            If Not System.IO.Directory.Exists(Path) Then
+            If Path <> "" AndAlso Not System.IO.Directory.Exists(Path) Then
                 System.IO.Directory.CreateDirectory(Path)
             End If
         Catch ex As Exception
@@ -496,6 +496,7 @@ Public Class Engine
                 ' Source rows are formatted with the destination's connection, so their
                 ' strings can be compared with the destination's own rows below.
                 Dim SourceSqlCmd As DBEntities.SqlCommand = Me.GetRowsForMappedTable(T, SourceDB.GetConnection, DestinationDB.GetConnection)
+                DestinationSqlCmd = Nothing
                 Try
                     ' A failure reading the destination is ignored. If DestinationSqlCmd is
                     ' Nothing, the whole source set is added.
@@ -603,8 +604,12 @@ Public Class Engine
                 End If
 
                 ColumnNames.Append(DestinationDB.FormatColumnName(ColumnName))
-                Dim Value As String = CType(DataRow(Counter), String)
-                ColumnValues.Append(DestinationDB.FormatFieldValue(Value, ColumnType))
+                If DataRow.IsNull(Counter) Then
+                    ColumnValues.Append("null")
+                Else
+                    Dim Value As String = CType(DataRow(Counter), String)
+                    ColumnValues.Append(DestinationDB.FormatFieldValue(Value, ColumnType))
+                End If
 
             Next
 

@@ -122,10 +122,15 @@ Public Class DBInspectorTests
 
     <Fact>
     Public Sub CompareMirrorsTheRowsOfMappedTablesThatDiffer()
-        Dim E As Engine = LoadedEngine(NewProfile("Prices", "Units"))
+        Dim P As Profile = NewProfile("Prices", "Units")
+        Using Source As New MSAccess(P.Source.MsAccessFile)
+            Source.RunSQL("insert into Prices (Code) values ('C')")
+        End Using
+        Dim E As Engine = LoadedEngine(P)
         E.Compare(False)
         Dim Mirror As SqlCommand = E.Inspector2.PendingSql.Cast(Of SqlCommand).Single(Function(C) C.Type = SqlCommand.SqlCommandTypes.MirrorData)
-        Assert.Equal({"delete from [Prices]", "insert into [Prices]([code], [price]) values ('A', 1.5)", "insert into [Prices]([code], [price]) values ('B', 2)"},
+        Assert.Equal({"delete from [Prices]", "insert into [Prices]([code], [price]) values ('A', 1.5)", "insert into [Prices]([code], [price]) values ('B', 2)",
+                      "insert into [Prices]([code], [price]) values ('C', null)"},
                      Mirror.SQL.Cast(Of String).ToArray)
     End Sub
 
