@@ -92,6 +92,7 @@ Public Module FTPLibrary
                 ' create flag has no effect here. Only the start directory is entered.
                 SetFTPWorkingDirectory(FTP, "", FTPStartDirectory, True)
             Catch ex As Exception
+                FTP.Dispose()
                 Throw New Exception("The specified starting directory '" & FTPStartDirectory & "' could not be connected to (" & ex.Message & "). Please ensure that the directory exists on the server")
             End Try
         Else
