@@ -88,7 +88,11 @@ Imports System.Windows.Forms
             If Description = "" Then Return ""
             ' Trailing dots are trimmed before the extension is added, so "Monthly." becomes
             ' "Monthly.rex".
-            Return Description.TrimEnd("."c) & ".rex"
+            Dim Name As String = Description.TrimEnd("."c)
+            For Each InvalidChar As Char In IO.Path.GetInvalidFileNameChars()
+                Name = Name.Replace(InvalidChar, "_"c)
+            Next
+            Return Name & ".rex"
         End Get
     End Property
 
@@ -164,7 +168,7 @@ Imports System.Windows.Forms
                 If RegExItem.RegexType = RestrictTo Then
                     ' Records the current file name so that a later save or delete targets
                     ' this item's file.
-                    RegExItem.OriginalFileName = RegExItem.FileName
+                    RegExItem.OriginalFileName = MyFile.Name
                     Result.Add(RegExItem)
                 End If
             Catch ex As Exception
