@@ -190,13 +190,14 @@ Public MustInherit Class SynchronizeBase
 
     Private Sub LockSynch()
         Try
-            If Not IO.File.Exists(Me.LockFileName) Then
+            If Not Me.IsLocked Then
                 Dim F As IO.FileStream = IO.File.Create(Me.LockFileName)
                 F.Close()
+                IO.File.SetLastWriteTime(Me.LockFileName, Date.Now)
 
-                ' Ownership is recorded only when this instance created the file. If a file
-                ' already exists, even a stale one, it is left alone, and a plain UnlockSynch
-                ' will not delete it.
+                ' Ownership is recorded only when this instance created or replaced the file.
+                ' A current lock held by another instance is left alone, and a plain
+                ' UnlockSynch will not delete it.
                 ThisSynchLockedByMe = True
 
             End If
@@ -375,7 +376,7 @@ Public MustInherit Class SynchronizeBase
                 If WhenCreated = Nothing Then WhenCreated = Date.Now
                 ' The GUID is 14 digits from WhenCreated, computed once and cached.
                 ' ResetProperties clears it so it is rebuilt from the new creation time.
-                _GUID &= WhenCreated.ToString("yyyyMMddhhmmss")
+                _GUID &= WhenCreated.ToString("yyyyMMddHHmmss")
 
             End If
 
@@ -745,7 +746,7 @@ Public MustInherit Class SynchronizeBase
                 ' This reads the stored entry directly, without the legacy fallback used by
                 ' the sort above.
                 Dim D As Object = S.DisplayOrders(UserGroupName)
-                If D <> Order Then
+                If D Is Nothing OrElse D <> Order Then
                     S.DisplayOrder(UserGroupName) = Order
                     S.SaveToDisk()
 

@@ -453,8 +453,8 @@ Public Class FileTransportTests
         File.SetLastWriteTime(S.LockFileName, Date.Now.AddHours(-2))
         S.SynchronizeAndUpdate()
         Assert.True(File.Exists(Path.Combine(Dest, "a.txt")))
-        ' A lock this instance did not take is left for its owner, or for the Admin tab to break.
-        Assert.True(File.Exists(S.LockFileName))
+        ' The stale lock was taken over for the run and released after it.
+        Assert.False(File.Exists(S.LockFileName))
     End Sub
 
     <Fact>
