@@ -98,6 +98,9 @@ Namespace TransferInterface.ServiceTypes
 
 
             Dim Webclient As WebClient = CreateWebClientCall(ActionName, Table)
+            If Webclient Is Nothing Then
+                Throw New Exception("There are no rows to send in the first table")
+            End If
 
             Dim B() As Byte
             Try
@@ -106,6 +109,8 @@ Namespace TransferInterface.ServiceTypes
                 B = Webclient.DownloadData(URL)
             Catch ex As Exception
                 Throw New Exception("The receiving URL refused the request or timed out: " & ex.Message)
+            Finally
+                Webclient.Dispose()
             End Try
 
             Dim Encoding As New System.Text.UTF8Encoding
