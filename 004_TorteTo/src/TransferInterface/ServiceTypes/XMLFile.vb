@@ -54,17 +54,21 @@ Namespace TransferInterface.ServiceTypes
 
         Public Function UploadTable(ByVal Table As System.Data.DataSet, ByVal TransferKey As String) As SydaRaDBSynchInterface.DBSynchServer.SynchReturn Implements TorteTo.TransferInterface.Core.IDBSynchServer.UploadTable
 
-            ' GetTempFileName creates an empty file on disk, not just a name.
-            Dim LocalFilePath As String = System.IO.Path.GetTempFileName
             Dim Output As New SydaRaDBSynchInterface.DBSynchServer.SynchReturn
             ' A DataSet with no tables counts as success with nothing sent.
             If Table.Tables.Count = 0 Then
                 Output.Success = True
                 Return Output
             End If
+            ' GetTempFileName creates an empty file on disk, not just a name.
+            Dim LocalFilePath As String = System.IO.Path.GetTempFileName
             Try
                 Table.WriteXml(LocalFilePath)
             Catch ex As Exception
+                Try
+                    File.Delete(LocalFilePath)
+                Catch
+                End Try
                 Output.Message = "The data could not be serialized to XML (" & ex.Message & ")"
                 Output.Success = False
                 Return Output
