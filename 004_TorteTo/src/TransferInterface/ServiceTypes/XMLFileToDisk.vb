@@ -43,7 +43,6 @@ Namespace TransferInterface.ServiceTypes
 
 
         Public Function UploadTable(ByVal Table As System.Data.DataSet, ByVal TransferKey As String) As SydaRaDBSynchInterface.DBSynchServer.SynchReturn Implements TorteTo.TransferInterface.Core.IDBSynchServer.UploadTable
-            Dim LocalFilePath As String = System.IO.Path.GetTempFileName
             Dim Output As New SydaRaDBSynchInterface.DBSynchServer.SynchReturn
             ' A DataSet with no tables counts as success with no file written.
             If Table.Tables.Count = 0 Then
