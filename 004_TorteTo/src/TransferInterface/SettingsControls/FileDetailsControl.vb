@@ -49,12 +49,13 @@ Namespace TransferInterface.SettingsControls
 		End Sub
 
 		Private Sub BtnBrowseDir_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnBrowseDir.Click
-			Dim Dlg As New FolderBrowserDialog
-			Dlg.ShowDialog()
-			' Cancelling leaves SelectedPath empty, so the current text is kept.
-			If Dlg.SelectedPath <> "" Then
-				TxtDirectory.Text = Dlg.SelectedPath
-			End If
+			Using Dlg As New FolderBrowserDialog
+				Dlg.ShowDialog()
+				' Cancelling leaves SelectedPath empty, so the current text is kept.
+				If Dlg.SelectedPath <> "" Then
+					TxtDirectory.Text = Dlg.SelectedPath
+				End If
+			End Using
 
 		End Sub
 
