@@ -47,6 +47,9 @@ Namespace TransferInterface.SettingsControls
 
                 If .WebServiceURL = "" Then strWarning.Append("Please specify the URL to transport your data to")
                 If .WebServiceUserID = "" Then strWarning.Append("Please specify your username in the transport settings")
+                If .WebServiceURL = "" OrElse .WebServiceUserID = "" Then
+                    MessageBox.Show(strWarning.ToString, "Transport settings", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                End If
             End With
 
         End Sub
