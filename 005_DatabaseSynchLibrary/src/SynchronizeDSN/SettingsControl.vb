@@ -64,6 +64,9 @@ Public Class SettingsControl
 
     Private Sub BindMappings()
         'Load mappings
+        For i As Integer = Me.PnlMappings.Controls.Count - 1 To 0 Step -1
+            Me.PnlMappings.Controls(i).Dispose()
+        Next
         Me.PnlMappings.Controls.Clear()
 
         ' With no mappings only this hint is shown, since the loop below adds nothing.
