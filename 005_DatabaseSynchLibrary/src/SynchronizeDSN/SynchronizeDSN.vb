@@ -74,9 +74,9 @@ Namespace SynchronizeDSN
             Dim sb As New SydaRa.Text.StringBuilder(vbCrLf, 100, True)
             sb.Append(CheckCommonSettings)
 
-            ' A missing source is reported only when both the DSN and the connection string are
+            ' A missing source is reported when the value that UseDSNConnectionString selects is
             ' empty.
-            If SourceDSN = "" And ConnectionString = "" Then
+            If (UseDSNConnectionString AndAlso SourceDSN = "") OrElse (Not UseDSNConnectionString AndAlso ConnectionString = "") Then
                 sb.Append("Please specify a source database")
             End If
 
