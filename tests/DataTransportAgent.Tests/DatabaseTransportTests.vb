@@ -75,6 +75,23 @@ Public Class DatabaseTransportTests
     End Sub
 
     <Fact>
+    Public Sub ATableWhoseFilterFailsSendsNoDeletes()
+        Dim People As String = NewPeopleTable("Ann", "Bob")
+        Dim Mapping As DBMapping = MappingOf(Source, People, "", "id")
+        Dim S = NewDsnTransport(GetType(XMLFileToDisk), Mapping)
+        S.SaveToDirectory = Path.Combine(NewTransportFolder(), "out")
+        S.Initialize()
+        S.SynchronizeAndUpdate()
+
+        Mapping.Where = "nosuchcolumn = 1"
+        S.SynchronizeAndUpdate()
+        Using Log As New MSAccess(Path.Combine(S.StorageFolderOnDiskOverride, "SynchMappings.mdb"))
+            Assert.Equal(2, CInt(Log.GetScalar("select count(*) from [" & People & "]")))
+        End Using
+        S.Dispose()
+    End Sub
+
+    <Fact>
     Public Sub BatchesSelectRowsByAllKeyColumns()
         Dim Table As String = "t" & Guid.NewGuid().ToString("N").Substring(0, 10)
         PgExec("create table " & Table & " (region integer, code varchar(5), amount integer, primary key (region, code))")

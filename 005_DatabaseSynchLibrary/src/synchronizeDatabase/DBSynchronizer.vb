@@ -266,14 +266,21 @@ Public Class DBSynchronizer
                 Catch ex As Exception
                     'there was an error synchronizing this row
                     Trace.WriteLine("SQL failed: " & SQL, "error")
+                    RecordsLeft -= 1
+                    ' The row's flag may still be set, so none is left to report a deletion.
+                    ResetTableToDeleted(TableName, False)
                 End Try
 
             Loop
 
+        Catch
+            ' Rows not yet read are still flagged, so none is left to report a deletion.
+            ResetTableToDeleted(TableName, False)
+            Throw
         Finally
 
             Dim Msg As String
-            ' RecordsLeft counts every row that was attempted, including rows whose SQL failed.
+            ' RecordsLeft counts every row that was synchronized without an error.
             If RecordsLeft = 0 Then
                 Msg = "No records were"
             ElseIf RecordsLeft = 1 Then
@@ -284,11 +291,11 @@ Public Class DBSynchronizer
             Trace.WriteLine(Msg & " synchronized")
 
 
-            ' Cmd is disposed only when a reader was obtained.
+            ' Cmd is disposed whenever it was obtained.
             If Not DR Is Nothing Then
-                Cmd.Dispose()
                 DR.Close()
             End If
+            If Not Cmd Is Nothing Then Cmd.Dispose()
         End Try
 
     End Sub
