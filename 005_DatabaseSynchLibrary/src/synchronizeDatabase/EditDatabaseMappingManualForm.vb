@@ -127,9 +127,9 @@ Public Class EditDatabaseMappingManualForm
             ' so each line after the first keeps a leading LF. For "A<CR><LF>B" the parts are "A"
             ' and "<LF>B".
             For Each Col As String In Me.TxtColumns.Text.Split(ControlChars.CrLf)
-                ' TrimStart strips that LF along with leading spaces. Trailing spaces stay, and
-                ' they affect the name match in SavePrimaryKey.
-                Col = Col.TrimStart()
+                ' Trim strips that LF along with leading and trailing spaces, so the name match
+                ' in SavePrimaryKey compares trimmed names.
+                Col = Col.Trim()
                 If Col <> "" Then
                     Mapping.Columns.Add(New Column(Col, ColumnTypes.UnknownType, False))
                 End If
