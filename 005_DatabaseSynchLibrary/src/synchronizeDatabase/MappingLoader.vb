@@ -88,6 +88,9 @@ Namespace synchronizeDatabase
                 DB.RunSQL(SQL)
                 Return True
             Catch Ex As Exception
+                ' Missing columns leave the plain table probe working; if it fails as well, the
+                ' table could not be reached, so the error is passed on rather than read as invalid.
+                If Not TableIsValid(TableName) Then Throw
                 Return False
             End Try
         End Function
