@@ -178,6 +178,7 @@ Namespace synchronizeDatabase
                 DBSynch.SourceDB = Me.SourceDB
             Catch ex As Exception
                 Trace.WriteLine("Could not open database connections: " & ex.ToString(), "error")
+                Me.MappingDB.CloseConnection()
                 Return
             End Try
 
@@ -230,12 +231,15 @@ Namespace synchronizeDatabase
                 DBSynch.TrimPrimaryKeyValue = Me.TrimPrimaryKeyFieldsWhenQueryingSourceDatabase
             Catch ex As Exception
                 Trace.WriteLine("Could not connect to database: " & ex.Message, "error")
+                Me.MappingDB.CloseConnection()
                 Return
             End Try
 
 
             If Me.ServiceType = "" Then
                 Trace.WriteLine("Please specify a service type in your settings", "error")
+                Me.MappingDB.CloseConnection()
+                Me.SourceDB.CloseConnection()
                 Return
             End If
 
@@ -253,12 +257,16 @@ Namespace synchronizeDatabase
 
             Catch ex As Exception
                 Trace.WriteLine("An instance of the specified service '" & ServiceType & "' could not be created: " & ex.Message, "error")
+                Me.MappingDB.CloseConnection()
+                Me.SourceDB.CloseConnection()
                 Return
 
             End Try
 
             If DBSynchServer Is Nothing Then
                 Trace.WriteLine("This synchronization has an unrecognised service type '" & ServiceType & "'. Please ensure that all required assemblies have been installed", "error")
+                Me.MappingDB.CloseConnection()
+                Me.SourceDB.CloseConnection()
                 Return
             End If
 
@@ -267,6 +275,9 @@ Namespace synchronizeDatabase
                 DBSynchServer.Initialize(Me)
             Catch ex As Exception
                 Trace.WriteLine("The destination server could not be contacted: " & ex.Message, "error")
+                Me.MappingDB.CloseConnection()
+                Me.SourceDB.CloseConnection()
+                DBSynchServer.Dispose()
                 Return
             End Try
 
