@@ -76,21 +76,22 @@ Public Class EmailManager
       Msg.From = New MailAddress(Sender)
     End If
 
-    Dim smtp As New System.Net.Mail.SmtpClient(SMTPServer)
+    Using smtp As New System.Net.Mail.SmtpClient(SMTPServer)
 
-    ' Credentials are set only if a user name or a password is configured.
-    If SMTPUserName <> "" Or SMTPPassword <> "" Then
-      smtp.Credentials = New System.Net.NetworkCredential(SMTPUserName, SMTPPassword)
-    End If
+      ' Credentials are set only if a user name or a password is configured.
+      If SMTPUserName <> "" Or SMTPPassword <> "" Then
+        smtp.Credentials = New System.Net.NetworkCredential(SMTPUserName, SMTPPassword)
+      End If
 
-    If SMTPPort <> 0 Then smtp.Port = SMTPPort
+      If SMTPPort <> 0 Then smtp.Port = SMTPPort
 
-    Try
-      smtp.Send(Msg)
-    Catch ex As Exception
-      ' The original exception is not kept as the inner exception; only its message survives.
-      Throw New Exception("Your mail could not be sent: " & ex.Message)
-    End Try
+      Try
+        smtp.Send(Msg)
+      Catch ex As Exception
+        ' The original exception is not kept as the inner exception; only its message survives.
+        Throw New Exception("Your mail could not be sent: " & ex.Message)
+      End Try
+    End Using
 
   End Sub
 
