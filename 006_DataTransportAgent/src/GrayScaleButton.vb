@@ -59,7 +59,7 @@ Public Class GrayScaleButton
     Public Sub LoadGrayScaleImage()
         OnImage = MyBase.Image
         If MyBase.Image Is Nothing Then
-            OnImage = MyBase.Image
+            OffImage = Nothing
         Else
             OffImage = CreateGrayScale(MyBase.Image)
         End If
@@ -105,7 +105,9 @@ Public Class GrayScaleButton
                 Dim rect As New RectangleF(0, MyBase.Height - 20, MyBase.Width, 20)
                 Dim strFormat As New StringFormat()
                 strFormat.Alignment = StringAlignment.Center
+                TextBrush.Color = MyBase.ForeColor
                 pevent.Graphics.DrawString(Me.Text, MyBase.Font, TextBrush, rect, strFormat)
+                strFormat.Dispose()
             End If
         Catch
         End Try
