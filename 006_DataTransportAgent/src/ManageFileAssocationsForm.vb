@@ -58,7 +58,7 @@ Public Class ManageFileAssocationsForm
     Private Sub btnaddopenverb_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnaddopenverb.Click
         Try
             ' Quoting %1 makes the shell pass a path containing spaces as one argument.
-            FA.SetExtensionCommandLine("OpenFileBackupPro", Application.ExecutablePath + " ""%1""", "Open with &File Backup Pro")
+            FA.SetExtensionCommandLine("OpenFileBackupPro", """" + Application.ExecutablePath + """ ""%1""", "Open with &File Backup Pro")
         Catch ex As Exception
             MsgBox(ex.ToString)
         End Try
