@@ -44,8 +44,11 @@ Public Class PopupForm
         Try
             Me.BtnClose.LoadGrayScaleImage()
             LblHeading.Text = Main.CurrentSkin.ShortName
-            Me.FadeOutTimer.Enabled = True
             Me.SetPosition()
+            ' Checked once the popup is in place, as FadeIn does.
+            If Not Me.ClientRectangle.Contains(Me.PointToClient(Cursor.Position)) Then
+                Me.FadeOutTimer.Enabled = True
+            End If
         Catch ex As Exception
 
         End Try
