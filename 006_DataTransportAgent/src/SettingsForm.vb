@@ -522,13 +522,15 @@ Public Class SettingsForm
                 Try
                     Cursor.Current = Cursors.WaitCursor
 
-                    Dim MailObj As System.Net.Mail.MailMessage = New System.Net.Mail.MailMessage(FromAddress, CurrentEmailAddress)
-                    MailObj.IsBodyHtml = True
-                    MailObj.Subject = Main.ApplicationName & " Log File"
-                    MailObj.Body = "<div style=""font-size:12px;font-family:tahoma, arial, verdana;"">" & Me.LogDetails.DocumentText & "</div>"
+                    Using MailObj As System.Net.Mail.MailMessage = New System.Net.Mail.MailMessage(FromAddress, CurrentEmailAddress)
+                        MailObj.IsBodyHtml = True
+                        MailObj.Subject = Main.ApplicationName & " Log File"
+                        MailObj.Body = "<div style=""font-size:12px;font-family:tahoma, arial, verdana;"">" & Me.LogDetails.DocumentText & "</div>"
 
-                    Dim sc As System.Net.Mail.SmtpClient = New System.Net.Mail.SmtpClient(SmtpServer)
-                    sc.Send(MailObj)
+                        Using sc As System.Net.Mail.SmtpClient = New System.Net.Mail.SmtpClient(SmtpServer)
+                            sc.Send(MailObj)
+                        End Using
+                    End Using
                     Trace.WriteLine("Log file sent to '" & CurrentEmailAddress & "'")
                 Catch ex As Exception
                     MessageBox.Show("Sorry, your mail could not be sent to '" & CurrentEmailAddress & "': " & ex.Message, "Mail Failed", MessageBoxButtons.OK)
