@@ -31,6 +31,13 @@ Public Class SystemTray
             If Not components Is Nothing Then
                 components.Dispose()
             End If
+            If Not NotifyIcon1 Is Nothing Then
+                NotifyIcon1.Visible = False
+                NotifyIcon1.Dispose()
+            End If
+            If Not CMSystemTray Is Nothing Then
+                CMSystemTray.Dispose()
+            End If
         End If
         MyBase.Dispose(disposing)
         ' Application.Exit stops the message loop started by Application.Run in Main, so
