@@ -149,6 +149,7 @@ Public Class TraceForm
         Try
             Dim CornerSize As Integer = 15
             Dim CornerBox As Integer = CornerSize * 2
+            If RegionPath IsNot Nothing Then RegionPath.Dispose()
             RegionPath = New GraphicsPath(FillMode.Winding)
 
             'Top left corner
@@ -163,7 +164,9 @@ Public Class TraceForm
             'Bottom left corner
             RegionPath.AddArc(0, Me.Height - CornerBox, CornerBox, CornerBox, 90, 90)
             RegionPath.CloseAllFigures()
+            Dim OldRegion As Region = Me.Region
             Me.Region = New Region(RegionPath)
+            If OldRegion IsNot Nothing Then OldRegion.Dispose()
         Catch ex As Exception
             Dim s As String = ex.ToString
         End Try
