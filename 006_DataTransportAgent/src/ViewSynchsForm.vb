@@ -366,6 +366,13 @@ Public Class ViewSynchsForm
         Me.LstSynchs.ColumnTypes(3) = ListView.ColumnType.DateTime
         Me.LstSynchs.ColumnTypes(4) = ListView.ColumnType.Alphabetic
 
+        For Each OldLI As SynchListViewItem In Me.LstSynchs.Items
+            Dim OldSynch As SynchronizeBase = OldLI.Tag
+            RemoveHandler OldSynch.StatusChanged, AddressOf OldLI.SetStatus
+            RemoveHandler OldSynch.NextSynchChanged, AddressOf OldLI.SetDate
+            RemoveHandler OldSynch.StatusChanged, AddressOf UpdateSingleSynchStatus
+            RemoveHandler OldSynch.NextSynchChanged, AddressOf UpdateSingleSynchDate
+        Next
         Me.LstSynchs.Items.Clear()
         Dim C As Integer = 0
         Dim Item As SynchronizeBase
@@ -412,7 +419,11 @@ Public Class ViewSynchsForm
 
     Private Sub UpdateListItem(ByVal LI As ListViewItem, ByVal Synch As SynchronizeBase)
         LI.SubItems(1).Text = Synch.Name
-        LI.SubItems(2).Text = Synch.SynchName
+        If Synch.IsReferencedSynch Then
+            LI.SubItems(2).Text = Synch.SynchName & " (referenced)"
+        Else
+            LI.SubItems(2).Text = Synch.SynchName
+        End If
     End Sub
 
     ''' <summary>
@@ -637,6 +648,7 @@ Public Class ViewSynchsForm
                             Cursor.Current = Cursors.Default
                         End Try
                     End If
+                    SynchForm.Dispose()
                 Catch ex As Exception
                     MsgBox("Your item could not be saved (" & ex.Message & ")", MsgBoxStyle.OkOnly, ApplicationName)
                     Trace.WriteLine(ex.Message, "error")
@@ -1618,16 +1630,18 @@ Public Class ViewSynchsForm
                     Cursor.Current = Cursors.WaitCursor
 
                     ' create message
-                    Dim M As New System.Net.Mail.MailMessage(FromAddress, Addr)
-                    M.IsBodyHtml = True
-                    M.Subject = ApplicationName & " Log File"
-                    ' The trace is sent as HTML, so line feeds become <br/> tags to keep its lines
-                    ' apart.
-                    M.Body = "<div style=""font-size:12px;font-family:tahoma, arial, verdana;"">" & Me.TxtTrace.Text.Replace(vbLf, "<br/>") & "</div>"
+                    Using M As New System.Net.Mail.MailMessage(FromAddress, Addr)
+                        M.IsBodyHtml = True
+                        M.Subject = ApplicationName & " Log File"
+                        ' The trace is sent as HTML, so line feeds become <br/> tags to keep its lines
+                        ' apart.
+                        M.Body = "<div style=""font-size:12px;font-family:tahoma, arial, verdana;"">" & System.Net.WebUtility.HtmlEncode(Me.TxtTrace.Text).Replace(vbLf, "<br/>") & "</div>"
 
-                    ' send mail
-                    Dim Client As New System.Net.Mail.SmtpClient(SmtpServer)
-                    Client.Send(M)
+                        ' send mail
+                        Using Client As New System.Net.Mail.SmtpClient(SmtpServer)
+                            Client.Send(M)
+                        End Using
+                    End Using
 
                     Trace.WriteLine("Trace information sent to '" & Addr & "'")
 
