@@ -101,8 +101,9 @@ Namespace FTPDownload
             Dim F As System.Windows.Forms.FolderBrowserDialog
             Try
                 F = New System.Windows.Forms.FolderBrowserDialog
-                F.ShowDialog()
-                TxtDestinationDirectory.Text = F.SelectedPath
+                If F.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                    TxtDestinationDirectory.Text = F.SelectedPath
+                End If
             Catch ex As Exception
                 MsgBox("Your folder could not be loaded. Please type it in manually", MsgBoxStyle.OkOnly, "Settings")
             Finally
