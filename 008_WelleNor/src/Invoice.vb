@@ -363,17 +363,12 @@ Public Class Invoice
             For Each Item As InvoiceItem In Me.Items
                 Dim FoundItem As Boolean = False
                 If Item.ItemNumber <> "" Then
-                    ' By ordering by ItemNumber, we can do a simple linear search and
-                    ' abort the search as soon as the candidate MYOB Item Number
-                    ' exceeds the ItemNumber that we are searching for
+                    ' The database sort order can differ from this comparison, so the
+                    ' whole list is searched for the ItemNumber that we are searching for
 
                     For Each DR As DataRow In MyobItems.Rows
                         Dim i As Integer = String.Compare(Item.ItemNumber.ToLower, SydaRa.Conversion.ToText(DR("ItemNumber")).ToLower)
-                        If i < 0 Then
-                            ' we are searching for "c" and just compared it to "d". There is no point
-                            ' in looking further down the list.
-                            Exit For
-                        ElseIf i = 0 Then
+                        If i = 0 Then
                             ' We found it!
                             FoundItem = True
                             Exit For

@@ -30,7 +30,7 @@ Public Class WelleNorTests
                "ItemNumber varchar(30), Quantity numeric(12,3), Description varchar(255), Price numeric(12,4), IncTaxPrice numeric(12,4), " &
                "Discount numeric(6,2), Total numeric(12,2), IncTaxTotal numeric(12,2), Job varchar(15), TaxCode varchar(3), GSTAmount numeric(12,2))")
         PgExec("insert into " & Schema & ".Cards (LastName) values (?)", "Acme Ltd")
-        PgExec("insert into " & Schema & ".Items (ItemNumber, ItemIsSold) values (?, ?), (?, ?)", "SVC1", "Y", "OLD1", "N")
+        PgExec("insert into " & Schema & ".Items (ItemNumber, ItemIsSold) values (?, ?), (?, ?), (?, ?)", "SVC1", "Y", "OLD1", "N", "kit1", "Y")
         Invoice.ClearCache()
         Return PgConnectionString & ";ConnSettings=set search_path to " & Schema
     End Function
@@ -112,6 +112,9 @@ Public Class WelleNorTests
         Unsold.Validate(Myob)
         Dim Empty As Invoice = LoadedInvoice("Acme Ltd")
         Empty.Validate(Myob)
+        ' "kit1" comes after "SVC1" in the database's order, though it compares lower.
+        Dim LowerCase As Invoice = LoadedInvoice("Acme Ltd", "kit1", 1, 10)
+        LowerCase.Validate(Myob)
         Myob.CloseConnection()
 
         Assert.True(Stranger.HasError)
@@ -121,6 +124,7 @@ Public Class WelleNorTests
         Assert.EndsWith("Item Number(s): " & vbCrLf & "OLD1", Unsold.ErrorMessage)
         Assert.DoesNotContain("register the company", Unsold.ErrorMessage)
         Assert.Contains("no line items", Empty.ErrorMessage)
+        Assert.False(LowerCase.HasError, LowerCase.ErrorMessage)
     End Sub
 
     <Fact>
