@@ -73,11 +73,13 @@ Namespace SynchronizeInvoices
                 MYOBDB = New ODBCDatabase(MYOBConnectionString)
             Catch ex As Exception
                 Dim Err As String = Invoice.ParseErrorMessage(ex.Message)
-                ' Only a non-empty parsed message stops the run here.
+                ' The run stops here whether or not the parsed message is empty.
                 If Err <> "" Then
                     Trace.WriteLine("The MYOB connection could not be opened (" & Err & ").", "error")
-                    Exit Sub
+                Else
+                    Trace.WriteLine("The MYOB connection could not be opened (" & ex.Message & ").", "error")
                 End If
+                Exit Sub
             End Try
 
             Dim BriteviaDb As MSSqlServer
