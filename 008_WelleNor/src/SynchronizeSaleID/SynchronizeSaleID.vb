@@ -58,10 +58,9 @@ Namespace SynchronizeSaleID
                         MyobDB = New ODBCDatabase(MYOBConnectionString)
                     Catch ex As Exception
                         Dim msg As String = Invoice.ParseErrorMessage(ex.Message)
-                        If msg <> "" Then
-                            Trace.WriteLine(msg, "error")
-                            Exit Sub
-                        End If
+                        If msg = "" Then msg = ex.Message
+                        Trace.WriteLine(msg, "error")
+                        Exit Sub
                     End Try
 
                     Try
@@ -197,6 +196,7 @@ Namespace SynchronizeSaleID
                                 End If
 
                             Catch ex As Exception
+                                SkipUpdate = True
                                 Dim msg As String = Invoice.ParseErrorMessage(ex.Message)
                                 If msg <> "" Then Trace.WriteLine("The new MYOB invoice number could not be obtained (" & msg & ") and your BRITEVIA copy will not have reverse updates available", "error")
                             Finally
