@@ -102,6 +102,7 @@ Public Class DBSynchronizer
             MappingDB.RunSQL(strSQL)
         Catch ex As Exception
             Trace.WriteLine("Table " & TableName & " could not clear its deletion flags (" & ex.Message & ")", "error")
+            Throw
         End Try
     End Sub
     Public Sub SynchronizeTable(ByVal SourceDT As DataTable, ByVal TableName As String, ByVal PrimaryKeys As ArrayList, ByVal DisplayName As String)
@@ -130,6 +131,7 @@ Public Class DBSynchronizer
                 ' AbortRequested set from the UI takes effect on the next row.
                 Application.DoEvents()
                 Try
+                    SQL = ""
                     ' The CRC covers the text of every column in column order, so reordering
                     ' or adding columns changes every stored CRC.
                     Dim CRC64 As Long = CalculateCRC(DRV, SourceDT.Columns.Count)
@@ -192,7 +194,9 @@ Public Class DBSynchronizer
                         End If
                     End If
                 Catch ex As Exception
-                    Trace.WriteLine("SQL failed: " & SQL, "error")
+                    Trace.WriteLine("Row " & ctr & " of " & TableName & " failed (" & ex.Message & "). SQL: " & SQL, "error")
+                    ' The row's flag may still be set, so none is left to report a deletion.
+                    ResetTableToDeleted(TableName, False)
                 End Try
             Next
         Finally
