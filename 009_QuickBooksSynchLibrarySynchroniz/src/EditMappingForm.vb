@@ -284,7 +284,7 @@ Public Class EditMappingForm
         Next
     End Sub
 
-    Private Sub DrpPrimary_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles DrpPrimary1.SelectedIndexChanged
+    Private Sub DrpPrimary_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles DrpPrimary1.SelectedIndexChanged, DrpPrimary2.SelectedIndexChanged, DrpPrimary3.SelectedIndexChanged
         If sender Is DrpPrimary1 Then
             SetKeyType(DrpPrimary1, DrpPrimaryType1)
         ElseIf sender Is DrpPrimary2 Then
