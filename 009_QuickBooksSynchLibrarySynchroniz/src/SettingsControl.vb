@@ -96,7 +96,14 @@ Public Class SettingsControl
 
 	Private Sub BindMappings()
 
+		Dim OldControls(PnlMappings.Controls.Count - 1) As System.Windows.Forms.Control
+		PnlMappings.Controls.CopyTo(OldControls, 0)
+
 		PnlMappings.Controls.Clear()
+
+		For Each OldControl As System.Windows.Forms.Control In OldControls
+			OldControl.Dispose()
+		Next
 
 		' When there are no mappings, only this hint is shown, because the loop below adds
 		' nothing.
