@@ -192,7 +192,8 @@ Public Class SynchronizeQuickBooks
             Next
             If a Is Nothing Then
                 Trace.WriteLine("This synchronization has an unrecognised service type '" & ServiceType & "'. Please ensure that all required assemblies have been installed", "error")
-                Exit Function
+                oSB.Append("This synchronization has an unrecognised service type '" & ServiceType & "'. Please ensure that all required assemblies have been installed")
+                Return oSB.ToString
             End If
             ' Each service declares which settings interface it reads, and only that interface's
             ' required value is checked.
@@ -419,6 +420,7 @@ Public Class SynchronizeQuickBooks
 
         If ServiceType = "" Then
             Trace.WriteLine("Please specify a service type in your settings", "error")
+            MappingDB.CloseConnection()
             Exit Sub
         End If
         'Load the service that will be used to send the transport
@@ -433,10 +435,12 @@ Public Class SynchronizeQuickBooks
 
         Catch ex As Exception
             Trace.WriteLine("An instance of the specified service '" & ServiceType & "' could not be created: " & ex.Message, "error")
+            MappingDB.CloseConnection()
             Exit Sub
         End Try
         If DBSynchService Is Nothing Then
             Trace.WriteLine("This synchronization has an unrecognised service type '" & ServiceType & "'. Please ensure that all required assemblies have been installed", "error")
+            MappingDB.CloseConnection()
             Exit Sub
         End If
         'Create a connection to the central server
@@ -445,6 +449,7 @@ Public Class SynchronizeQuickBooks
             DBSynchService.Initialize(Me)
         Catch ex As Exception
             Trace.WriteLine("The central server could not be contacted: " & ex.ToString, "error")
+            MappingDB.CloseConnection()
             Exit Sub
         End Try
 
