@@ -92,12 +92,15 @@ Public Class SystemMonitorTests
         Job.WaitForExit = True
         Job.ProcessTimeoutSeconds = 1
 
-        Dim Watch As Stopwatch = Stopwatch.StartNew
-        Run(Job)
-        Assert.InRange(Watch.Elapsed.TotalSeconds, 0.9, 20)
-        Dim Pid As Integer = CInt(IO.File.ReadAllText(PidFile).Trim)
-        Threading.Thread.Sleep(500)
-        Assert.False(IO.Directory.Exists("/proc/" & Pid), "the command is still running")
+        For Each CaptureOutput As Boolean In {False, True}
+            Job.OverwriteStandardOutput = CaptureOutput
+            Dim Watch As Stopwatch = Stopwatch.StartNew
+            Run(Job)
+            Assert.InRange(Watch.Elapsed.TotalSeconds, 0.9, 20)
+            Dim Pid As Integer = CInt(IO.File.ReadAllText(PidFile).Trim)
+            Threading.Thread.Sleep(500)
+            Assert.False(IO.Directory.Exists("/proc/" & Pid), "the command is still running")
+        Next
     End Sub
 
     <Fact>

@@ -186,6 +186,23 @@ Namespace CommandLine
                     tmr.Dispose()
                 End If
 
+                ' Runs before the output is read, so reading cannot block on a process that
+                ' outlived the timeout. Output it already wrote is still read below.
+                If Me.WaitForExit AndAlso Not Me.WorkerProcess.HasExited Then
+                    Trace.WriteLine("The process has been running for " & Me.ProcessTimeoutSeconds & " seconds, and will be terminated. To change this behaviour, please modify your settings", "info")
+
+                    Try
+                        Me.Status = "Timeout reached - killing process"
+                        ' Kill throws if the process has already exited. That case is logged as
+                        ' info.
+                        Me.WorkerProcess.Kill()
+                        ' Process terminated. 
+                    Catch ex As Exception
+                        ' process could not be terminated - probably already quit
+                        Trace.WriteLine("The process could not be killed: " & ex.Message, "info")
+                    End Try
+                End If
+
                 If Me.AbortRequested Then
                     Exit Sub
                 End If
@@ -217,25 +234,11 @@ Namespace CommandLine
                     End If
                 End If
 
-                ' Runs after the output has been read, so a kill here cannot lose output that was
-                ' already captured.
-                If Me.WaitForExit AndAlso Not Me.WorkerProcess.HasExited Then
-                    Trace.WriteLine("The process has been running for " & Me.ProcessTimeoutSeconds & " seconds, and will be terminated. To change this behaviour, please modify your settings", "info")
-
-                    Try
-                        Me.Status = "Timeout reached - killing process"
-                        ' Kill throws if the process has already exited. That case is logged as
-                        ' info.
-                        Me.WorkerProcess.Kill()
-                        ' Process terminated. 
-                    Catch ex As Exception
-                        ' process could not be terminated - probably already quit
-                        Trace.WriteLine("The process could not be killed: " & ex.Message, "info")
-                    End Try
-                End If
 
             Finally
-
+                If Me.WorkerProcess IsNot Nothing Then
+                    Me.WorkerProcess.Dispose()
+                End If
             End Try
         End Sub
 
