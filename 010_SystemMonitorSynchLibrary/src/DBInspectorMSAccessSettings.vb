@@ -17,6 +17,7 @@ Public Class DBInspectorMSAccessSettings
 
         End Try
         dlg.ShowDialog()
+        dlg.Dispose()
     End Sub
 
     Private Sub OnSourceAccessFileSelected(ByVal Obj As Object, ByVal e As System.ComponentModel.CancelEventArgs)
@@ -37,6 +38,7 @@ Public Class DBInspectorMSAccessSettings
 
         End Try
         dlg.ShowDialog()
+        dlg.Dispose()
     End Sub
 
     Private Sub OnSourceWGFileSelected(ByVal Obj As Object, ByVal e As System.ComponentModel.CancelEventArgs)

@@ -153,6 +153,7 @@ Namespace CommandLine
             ' the text box unchanged.
             AddHandler x.FileOk, AddressOf Me.OnApplicationPathFileSelected
             x.ShowDialog()
+            x.Dispose()
         End Sub
 
         Private Sub OnApplicationPathFileSelected(ByVal Obj As Object, ByVal E As System.ComponentModel.CancelEventArgs)
@@ -179,6 +180,7 @@ Namespace CommandLine
             End Try
             AddHandler x.FileOk, AddressOf Me.OnOutputPathFileSelected
             x.ShowDialog()
+            x.Dispose()
         End Sub
 
         Private Sub OnOutputPathFileSelected(ByVal Obj As Object, ByVal E As System.ComponentModel.CancelEventArgs)
