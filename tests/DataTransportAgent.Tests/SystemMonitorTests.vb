@@ -167,13 +167,15 @@ Public Class SystemMonitorTests
     <Fact>
     Public Sub DiskSpaceMonitorAlertsThroughItsDrive()
         Dim Low As DiskSpaceMonitor.DiskSpaceMonitor = NewJob(Of DiskSpaceMonitor.DiskSpaceMonitor)()
-        SaveSettings(Low, "DrpDrives", 0, "RadAlertSize", True, "TxtRemainingMB", "1000000000")
+        SaveSettings(Low, "DrpDrives", 0, "ChkSendAlert", True, "RadAlertSize", True, "TxtRemainingMB", "1000000000")
         Assert.Equal("", Low.CheckSettings)
         Assert.True(Run(Low))
         Assert.Contains("remaining on drive " & Low.DriveName, Low.GetHtmlForPopup)
+        SaveSettings(Low, "ChkSendAlert", False)
+        Assert.False(Run(Low))
 
         Dim Plenty As DiskSpaceMonitor.DiskSpaceMonitor = NewJob(Of DiskSpaceMonitor.DiskSpaceMonitor)()
-        SaveSettings(Plenty, "DrpDrives", 0, "RadAlertPercentage", True, "TxtRemainingPercentage", "0.001")
+        SaveSettings(Plenty, "DrpDrives", 0, "ChkSendAlert", True, "RadAlertPercentage", True, "TxtRemainingPercentage", "0.001")
         Assert.False(Run(Plenty))
     End Sub
 

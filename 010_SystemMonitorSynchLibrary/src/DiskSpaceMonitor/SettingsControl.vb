@@ -111,9 +111,9 @@ Namespace DiskSpaceMonitor
             REM Save the drive name
             Synch.DriveName = CType(CType(DrpDrives.SelectedItem, ListViewItem).Tag, Scripting.Drive).DriveLetter
 
-            REM Save the alert types
-            Synch.SendAlertOnSize = RadAlertSize.Checked
-            Synch.SendAlertOnPercentage = RadAlertPercentage.Checked
+            REM Save the alert types; with the 'send alert' box cleared, neither is engaged
+            Synch.SendAlertOnSize = ChkSendAlert.Checked AndAlso RadAlertSize.Checked
+            Synch.SendAlertOnPercentage = ChkSendAlert.Checked AndAlso RadAlertPercentage.Checked
 
             REM Save the alert levels
             Synch.AlertWhenUnderPercentage = SydaRa.Conversion.ToDouble(TxtRemainingPercentage.Text)
