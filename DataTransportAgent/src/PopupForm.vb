@@ -171,7 +171,6 @@ Public Class PopupForm
         ' saved at most once per FadeIn.
         If CancelFadeIn Then Exit Sub
 
-        Dim Name As String = System.Threading.Thread.CurrentThread.Name
         '-- Set that the user has acknowledged the notification
         If Me.ChkOkay.Checked AndAlso (Not Me.SynchList Is Nothing) Then
             For Each synch As TorteTo.SynchronizeBase In Me.SynchList
@@ -266,7 +265,6 @@ Public Class PopupForm
             ' it.
             Me.Region = New Region(Me.RegionPath)
         Catch ex As Exception
-            Dim str As String = ex.ToString
         End Try
     End Sub
 
@@ -285,7 +283,6 @@ Public Class PopupForm
                 e.Graphics.DrawPath(Me.BorderPen, Me.RegionPath)
             End If
         Catch ex As Exception
-            Dim str As String = ex.Message
         End Try
     End Sub
 
@@ -309,8 +306,6 @@ Public Class PopupForm
             FadeOutTimer.Stop()
             If Me.Opacity < Me.MaxOpacity Then Me.Invoke(SetOpacityMarshaller, New Object() {MaxOpacity})
         Catch ex As Exception
-            Dim Msg As String = ex.Message
-            Msg = Msg
         End Try
     End Sub
 

@@ -115,7 +115,6 @@ Public Class SettingsForm
             ' CtlSynchSettings.Save is still called when saving.
             Me.PnlSynchSettings.Controls.Add(Me.CtlSynchSettings)
             With DirectCast(Me.CtlSynchSettings.Controls(0), Crownwood.Magic.Controls.TabControl)
-                Dim AllTabsCount As Integer = 0
                 ' Always taking the last page and inserting it at index 1 keeps the original page
                 ' order right after the General tab. Example: pages A, B, C give General, C, then
                 ' General, B, C, then General, A, B, C.
@@ -303,7 +302,6 @@ Public Class SettingsForm
 
             ' The file may have gone since the list was built.
             If IO.File.Exists(SelectedLogFilePath) Then
-                Dim LogUrl As Object = SelectedLogFilePath
                 Me.LogDetails.Url = New Uri(SelectedLogFilePath)
                 Me.LogDetails.Visible = True
             Else

@@ -168,7 +168,6 @@ Public Class TraceForm
             Me.Region = New Region(RegionPath)
             If OldRegion IsNot Nothing Then OldRegion.Dispose()
         Catch ex As Exception
-            Dim s As String = ex.ToString
         End Try
     End Sub
 
@@ -193,7 +192,6 @@ Public Class TraceForm
                 e.Graphics.DrawPath(BorderPen, RegionPath)
             End If
         Catch ex As Exception
-            Dim sException As String = ex.Message
         End Try
     End Sub
 

@@ -412,8 +412,6 @@ Public Class ViewSynchsForm
                 LstSynchs.Sort(Order)
             End If
         Catch ex As Exception
-            Dim S As String = ex.ToString
-            S = S
         End Try
     End Sub
 
@@ -1237,7 +1235,6 @@ Public Class ViewSynchsForm
         If Me.LstSynchs.SelectedItems.Count = 1 And Not SystemWorking Then
             Try
                 Dim Item As SynchronizeBase = Me.LstSynchs.SelectedItems(0).Tag
-                Dim Previewable As Boolean = False
                 For Each itm As Type In Item.GetType.GetInterfaces
                     If itm Is GetType(IPreviewable) Then
                         CType(Item, IPreviewable).ShowPreview()

@@ -13,7 +13,6 @@ Public Class DBSynchronizer
 
     Const SQL_DATE_FORMAT_STRING As String = "yyyy MM dd"
     Public MappingDB As MSAccess
-    Dim SourceDT As DataTable
     ''' <summary>
     ''' Only GetRecordsForUpload uses this; the mark and remove methods use their own fixed
     ''' limit of 100.
@@ -38,7 +37,6 @@ Public Class DBSynchronizer
         Const MAX_BATCH_SIZE As Integer = 100
         Dim SB As New StringBuilder(" or ")
         Dim WhereSB As StringBuilder
-        SB = New StringBuilder(" or ")
         Dim DBU1 As New DBUpdater(MappingDB.FormatTableName(DT.TableName), "", "#")
         ' Stamping the current date takes these rows out of the pending set read by
         ' GetRecordsForUpload.
@@ -74,7 +72,6 @@ Public Class DBSynchronizer
         Const MAX_BATCH_SIZE As Integer = 100
         Dim SB As New StringBuilder(" or ")
         Dim WhereSB As StringBuilder
-        SB = New StringBuilder(" or ")
         For Each DR As DataRow In DT.Rows
             WhereSB = New StringBuilder(" and ")
             For Each DBC1 As DBInspector.DBEntities.Column In PrimaryKeys
@@ -106,7 +103,6 @@ Public Class DBSynchronizer
         End Try
     End Sub
     Public Sub SynchronizeTable(ByVal SourceDT As DataTable, ByVal TableName As String, ByVal PrimaryKeys As ArrayList, ByVal DisplayName As String)
-        Me.SourceDT = SourceDT
         Dim TotalRowsChanged As Integer
         Dim ctr As Integer
         Dim SQL As String

@@ -172,7 +172,6 @@ Public Class EditMappingForm
     End Sub
 
     Private Sub BindCustomFormatters()
-        Dim A As System.Reflection.Assembly = Reflection.Assembly.GetExecutingAssembly
         Me.DrpCustomFormatter.Items.Clear()
 
         For Each Parser As QbXmlParserBase In QbXmlParserBase.GetAllParserTypes
@@ -222,7 +221,6 @@ Public Class EditMappingForm
         DrpPrimary3.Visible = False
 
         Dim columns As New ArrayList
-        Dim returnCode As Boolean = False
 
         'obtain the columns from QB XML dataset instead
         Dim Table As DataTable = QuickBooksResult.Tables(TableName)
@@ -250,8 +248,6 @@ Public Class EditMappingForm
 
         'bind all columns to the primary key drop down
         For Each Col As Column In columns
-            Dim Itm As New ListViewItem(Col.Name)
-            Itm.Tag = Col
             DrpPrimary1.Items.Add(Col)
             DrpPrimary2.Items.Add(Col)
             DrpPrimary3.Items.Add(Col)
@@ -303,7 +299,6 @@ Public Class EditMappingForm
                 Dim Clm As Column = DrpKey.SelectedItem
                 DrpType.SelectedIndex = DrpType.Items.IndexOf(Clm.SQLColumnType.ToString)
             Catch ex As Exception
-                Dim s As String = ex.ToString
             End Try
 
         Else

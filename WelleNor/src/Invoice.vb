@@ -142,7 +142,6 @@ Public Class Invoice
     End Sub
     Private Shared ReadOnly Property MYOBCustomerList(ByVal MyobDB As SydaRa.DB.ODBCDatabase) As DataTable
         Get
-            Dim Res As DataTable = _MYOBCustomerList
             ' The list is reloaded when it has never been loaded, after ClearCache, or when it is
             ' more than 20 seconds old.
             If _MYOBCustomerList Is Nothing OrElse LastMYOBCustomerListSynchTime = CDate(Nothing) OrElse (LastMYOBCustomerListSynchTime < Now.AddSeconds(-20)) Then
@@ -287,10 +286,7 @@ Public Class Invoice
             ' This local Items hides the Items field, which is why the loop adds to Me.Items.
             Dim Items As DataTable = Database.GetDT(Cmd)
 
-            Dim Count As Integer = Items.Rows.Count
-            Dim i As Integer = 0
             For Each Item As DataRow In Items.Rows
-                i += 1
                 Dim NewItem As New InvoiceItem
 
                 NewItem.Quantity = SydaRa.Conversion.ToDouble(Item("Quantity"))

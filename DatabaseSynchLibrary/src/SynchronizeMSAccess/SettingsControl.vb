@@ -118,8 +118,6 @@ Public Class SettingsControl
             Me.FrmEditMapping.ShowDialog()
             Return FrmEditMapping.MappingAdded
         Catch ex As Exception
-            Dim str As String = ex.ToString()
-            str = str
         Finally
             ' Runs after MappingAdded has been read, even on Return.
             If Not (Me.FrmEditMapping Is Nothing) Then

@@ -13,7 +13,6 @@ Namespace synchronizeDatabase
 
 #Region "Table Related"
         Private _Tablename As String = ""
-        Private _Fields As String = ""
         Private _Where As String = ""
 
         ''' <summary>

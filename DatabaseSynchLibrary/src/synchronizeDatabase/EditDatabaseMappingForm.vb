@@ -453,7 +453,6 @@ Public Class EditDatabaseMappingForm
                 DrpType.SelectedIndex = _
                     DrpType.Items.IndexOf(ZCol.SQLColumnType.ToString)
             Catch ex As Exception
-                Dim ZErr As String = ex.ToString
             End Try
         Else
             ' No key selected clears its type.

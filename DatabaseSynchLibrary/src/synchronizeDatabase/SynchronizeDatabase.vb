@@ -283,10 +283,8 @@ Namespace synchronizeDatabase
 
 
             Try
-                Dim i As Integer = 0
                 For Each Mapping As DBMapping In Mappings
                     Dim MessageBuilder As New StringBuilder("<br>", 100, True) 'Whether to send an email notification to the administrator (not much point if nothing happens)
-                    i += 1
                     ' An abort returns through the Finally below, which closes both databases and
                     ' disposes the transfer service.
                     If AbortRequested Then Return

@@ -143,7 +143,6 @@ Public Class DownloadHTTP
         Dim zipTarget As String = Path.Combine(DestinationDirectory, CompressedFileName(True))
         Trace.WriteLine("Creating zip file at " & zipTarget)
         Dim zip As ICSharpCode.SharpZipLib.Zip.ZipOutputStream = Nothing
-        Dim IncludeTimeStamp As Boolean = True ' when the file is (re)saved, give it a unique name
 
 
         Try

@@ -67,8 +67,6 @@ Namespace RssFeed
                             Dim ChannelHeaderMatch As String = ThisMatch.Value
                             Dim RssTitle As String = GetRssComponent(ChannelHeaderMatch, "title")
                             Dim RssDescription As String = GetRssComponent(ChannelHeaderMatch, "description")
-                            Dim RssLink As String = GetRssComponent(ChannelHeaderMatch, "link")
-                            Dim RssCopyright As String = GetRssComponent(ChannelHeaderMatch, "copyright")
                             channelHeaderContent = "<font size=2 color=#666666>" + RssTitle + "</font><br>" + RssDescription
                             Dim ImageMatch As Match = Regex.Match(FullHTML, "<image>(?<content>.*?)\</image>", System.Text.RegularExpressions.RegexOptions.Singleline Or System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                             If ImageMatch IsNot Nothing AndAlso ImageMatch.Success Then

@@ -334,7 +334,6 @@ Namespace SynchronizeInvoices
                                     Dim InvNo As String = I.InvoiceNumber
                                     Dim Memo As String = I.Memo
                                     Dim InvDate As String = I.SaleDate.ToString("dd MMM yyyy")
-                                    Dim ExportDate As Date = I.ExportDate
 
                                     Dim SQL As String = "select SaleID from Sales where InvoiceNumber=? and Memo=? and InvoiceDate=?"
                                     Dim cmd2 As New Odbc.OdbcCommand(SQL, MYOBDB.DBConn)

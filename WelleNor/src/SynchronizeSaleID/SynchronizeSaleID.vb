@@ -163,7 +163,6 @@ Namespace SynchronizeSaleID
                                 ' query and in the report lines, so reported dates match what was
                                 ' searched for.
                                 Dim DateValue As String = Inv.SaleDate.ToString("dd MMM yyyy")
-                                Dim expdate As Date = Inv.ExportDate
                                 ' ODBC binds '?' placeholders by position, not by name. The
                                 ' parameters below must be added in the order InvoiceNumber, then
                                 ' Memo.

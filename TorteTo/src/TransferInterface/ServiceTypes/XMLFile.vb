@@ -107,7 +107,6 @@ Namespace TransferInterface.ServiceTypes
                         File.Delete(LocalFilePath)
                     End If
                 Catch ex As Exception
-                    Dim T As String = ex.ToString
                 End Try
             End Try
 
