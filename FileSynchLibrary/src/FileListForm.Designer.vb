@@ -1,4 +1,4 @@
-' Missing from the first commit: designer part of FileListForm.
+' Designer part of FileListForm.
 Partial Public Class FileListForm
     Inherits System.Windows.Forms.Form
 

@@ -1,5 +1,4 @@
-' Missing from the first commit: the "View Selected Files" list of both settings controls, written
-' from its callers (New, BindFiles, ShowDialog).
+' The "View Selected Files" list of both settings controls.
 Partial Public Class FileListForm
 
     Public Sub New()
