@@ -266,8 +266,7 @@ Public Class DBSynchronizer
     Public Function GetRecordsForDeletion(ByVal Tablename As String) As DataSet
         ' Returns the rows whose deletion flag survived the last full scan.
         Dim SQL = "select * from " & MappingDB.FormatTableName(Tablename) & " where DBSynch_DeletedFromSource=True"
-        Dim DS As DataSet = MappingDB.GetDS(SQL)
-        Return DS
+        Return MappingDB.GetDS(SQL)
     End Function
     Private Function CalculateCRC(ByVal DR As DataRowView, ByVal ColumnCount As Integer) As Long
         Dim PackageSB As New System.Text.StringBuilder(1000)

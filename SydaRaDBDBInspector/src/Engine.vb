@@ -394,8 +394,7 @@ Public Class Engine
     End Function
 
     Private Function LoadFromFile(ByVal FileName As String, ByVal T As Type) As BaseInspector
-        Dim Inspector As BaseInspector = CType(SydaRa.Objects.Serialization.LoadObjectFromDisk(T, FileName, "data"), BaseInspector)
-        Return Inspector
+        Return CType(SydaRa.Objects.Serialization.LoadObjectFromDisk(T, FileName, "data"), BaseInspector)
     End Function
 #End Region
 

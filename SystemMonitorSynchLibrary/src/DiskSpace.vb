@@ -236,8 +236,7 @@ Public Class DiskSpace
             strListItems.Add(item.ToString)
         Next
         ' The typed ToArray gives a String() that String.Join accepts. An empty list gives "".
-        Dim FList As String = String.Join(vbNewLine, DirectCast(strListItems.ToArray(GetType(String)), String()))
-        Return FList
+        Return String.Join(vbNewLine, DirectCast(strListItems.ToArray(GetType(String)), String()))
     End Function
 
     Private Function FormatList() As String

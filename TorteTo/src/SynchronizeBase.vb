@@ -94,8 +94,7 @@ Public MustInherit Class SynchronizeBase
                 Case SortTypes.DisplayOrder
                     ' Ascending by display order. Orders 3 and 5 give -2, so the item with
                     ' order 3 sorts first.
-                    Dim Ret As Integer = DirectCast(x, SynchronizeBase).DisplayOrder(UserGroupName) - DirectCast(y, SynchronizeBase).DisplayOrder(UserGroupName)
-                    Return Ret
+                    Return DirectCast(x, SynchronizeBase).DisplayOrder(UserGroupName) - DirectCast(y, SynchronizeBase).DisplayOrder(UserGroupName)
 
                 Case SortTypes.SynchName
                     ' Name sorting ignores UserGroupName. It sorts by library group name, then
@@ -183,8 +182,7 @@ Public MustInherit Class SynchronizeBase
     ''' </summary>
     Public ReadOnly Property LockFileName() As String
         Get
-            Dim Ret As String = IO.Path.Combine(Me.StorageFolderOnDisk, "dta.lock")
-            Return Ret
+            Return IO.Path.Combine(Me.StorageFolderOnDisk, "dta.lock")
         End Get
     End Property
 

@@ -175,9 +175,7 @@ Public Class QueryDatabase
                 Dim Row As Integer = 0
 
                 ' Create the 'headers'
-                Dim RowBuilder As SydaRa.Text.StringBuilder = Nothing
-
-                RowBuilder = New SydaRa.Text.StringBuilder(vbTab, 100, True)
+                Dim RowBuilder As New SydaRa.Text.StringBuilder(vbTab, 100, True)
                 SBHTML.Append("<tr style=""font-weight:bold;background-color:#cccccc"" valign=top>")
 
                 For Row = 0 To Table.Columns.Count - 1

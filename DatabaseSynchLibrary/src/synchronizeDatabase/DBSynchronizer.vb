@@ -398,8 +398,7 @@ Public Class DBSynchronizer
         ' These are the rows SynchronizeTable left flagged because they were not found in the
         ' source.
         SQL = "select * from " & MappingDB.FormatTableName(Tablename, "") & " where DBSynch_DeletedFromSource=True"
-        Dim DS As DataSet = MappingDB.GetDS(SQL)
-        Return DS
+        Return MappingDB.GetDS(SQL)
     End Function
 
     ''' <summary>

@@ -210,8 +210,7 @@ Public Class EditDatabaseMappingForm
     ''' </summary>
     Private Sub TxtTable_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TxtTable.Leave
         If SelectedTable = PreviousTableName Then Return
-        Dim ZTarget As String = SelectedTable
-        BindColumns(ZTarget)
+        BindColumns(SelectedTable)
     End Sub
 
     Private Sub BindColumns(ByVal TableName As String)

@@ -130,15 +130,12 @@ Public Class SynchronizeFiles
       End If
 
       If IncludeTimeStamp AndAlso AddTimeStampSuffix <> "" Then
-        Dim TimeStamped As String
-
         ' The time stamp goes before the extension. Example: "Backup.zip" with suffix "yyyyMMdd"
         ' gives "Backup <formatted now>.zip". Each call reads Date.Now again, so two calls can
         ' give different names.
-        TimeStamped = _CompressedFileName.Insert(_CompressedFileName.LastIndexOf("."c), " " & _
-                                                 Date.Now.ToString(AddTimeStampSuffix).Replace("p.m.", "pm") _
-                                                                                      .Replace("a.m.", "am"))
-        Return TimeStamped
+        Return _CompressedFileName.Insert(_CompressedFileName.LastIndexOf("."c), " " & _
+                                          Date.Now.ToString(AddTimeStampSuffix).Replace("p.m.", "pm") _
+                                                                               .Replace("a.m.", "am"))
       Else
         Return _CompressedFileName
       End If
@@ -919,13 +916,11 @@ Public Class SynchronizeFiles
 
   Private Function GetDeletedFiles() As DataTable
     Dim SQL As String
-    Dim Deleted As DataTable
 
     SQL = "select * from " & TABLE_NAME & _
       " where " & DELETED_FIELD_NAME & "=" & _
       MappingDB.FormatFieldValue("True", DBInspector.DBEntities.ColumnTypes.dbBit)
-    Deleted = MappingDB.GetDT(SQL, False)
-    Return Deleted
+    Return MappingDB.GetDT(SQL, False)
   End Function
 
   ''' <summary>
@@ -940,8 +935,7 @@ Public Class SynchronizeFiles
           " and " & _
           DELETED_FIELD_NAME & "=" & _
           MappingDB.FormatFieldValue("False", DBInspector.DBEntities.ColumnTypes.dbBit)
-    Dim Files As DataTable = MappingDB.GetDT(SQL, False)
-    Return Files
+    Return MappingDB.GetDT(SQL, False)
   End Function
 
   Overrides Function CheckSettings() As String
@@ -1017,8 +1011,7 @@ Public Class SynchronizeFiles
   End Sub
 
   Public Overrides Function GetSettingsControl() As TorteTo.SettingsControlBase
-    Dim ctl As New SettingsControl(Me)
-    Return ctl
+    Return New SettingsControl(Me)
   End Function
 
   ''' <summary>

@@ -110,9 +110,7 @@ Public Class DownloadHTTP
             If IncludeTimeStamp = False OrElse AddTimeStampSuffix = "" Then Return _CompressedFileName
             'Windows hates periods (.) except before file extensions
             'This statement replaces p.m. and a.m. with pm and am
-            Dim FileName As String = _CompressedFileName.Insert(_CompressedFileName.LastIndexOf("."c), " " & Date.Now.ToString(AddTimeStampSuffix).Replace("p.m.", "pm").Replace("a.m.", "am"))
-
-            Return FileName
+            Return _CompressedFileName.Insert(_CompressedFileName.LastIndexOf("."c), " " & Date.Now.ToString(AddTimeStampSuffix).Replace("p.m.", "pm").Replace("a.m.", "am"))
         End Get
         Set(ByVal Value As String)
             _CompressedFileName = Value

@@ -435,8 +435,7 @@ Namespace SynchronizeInvoices
 
         Public Overrides Function GetSettingsControl() As SettingsControlBase
 
-            Dim SC As New SettingsControl(Me)
-            Return SC
+            Return New SettingsControl(Me)
 
         End Function
 

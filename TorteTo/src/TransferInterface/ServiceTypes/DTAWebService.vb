@@ -88,7 +88,6 @@ Namespace TransferInterface.ServiceTypes
         Public Function UploadTable(ByVal Table As System.Data.DataSet, ByVal TransferKey As String) As SydaRaDBSynchInterface.DBSynchServer.SynchReturn Implements TorteTo.TransferInterface.Core.IDBSynchServer.UploadTable
             Dim Deflate As New Deflater(Deflater.BEST_COMPRESSION)
             Dim MStream As New MemoryStream
-            Dim Output As SydaRaDBSynchInterface.DBSynchServer.SynchReturn
             Dim DeflateStream As New DeflaterOutputStream(MStream, Deflate)
             Dim C As String = Table.GetXml
             Dim B As Byte()
@@ -107,8 +106,7 @@ Namespace TransferInterface.ServiceTypes
 
             ' If compression threw, the exception has already left the method, so B is always
             ' assigned here.
-            Output = WS.UploadCompressedTable(B)
-            Return Output
+            Return WS.UploadCompressedTable(B)
 
         End Function
 
@@ -129,7 +127,6 @@ Namespace TransferInterface.ServiceTypes
 
             Dim Deflate As New Deflater(Deflater.BEST_COMPRESSION)
             Dim MStream As New MemoryStream
-            Dim Output As SydaRaDBSynchInterface.DBSynchServer.SynchReturn
             Dim DeflateStream As New DeflaterOutputStream(MStream, Deflate)
             Dim C As String = Table.GetXml
             Dim B As Byte()
@@ -143,8 +140,7 @@ Namespace TransferInterface.ServiceTypes
                 MStream.Close()
                 DeflateStream.Close()
             End Try
-            Output = WS.DeleteRecordsCompressed(B, ColumnNames.ToString, ColumnTypes.ToString)
-            Return Output
+            Return WS.DeleteRecordsCompressed(B, ColumnNames.ToString, ColumnTypes.ToString)
         End Function
 
 
@@ -156,8 +152,7 @@ Namespace TransferInterface.ServiceTypes
             Dim A As New SydaRaDBSynchInterface.DBEntityArraylist
             A.AddRange(Columns)
             Dim Elem As System.Xml.XmlElement = SydaRa.Objects.Serialization.Serialize(A)
-            Dim Output As SydaRaDBSynchInterface.DBSynchServer.SynchReturn = WS.CreateDatabaseStructure(TableName, Elem)
-            Return Output
+            Return WS.CreateDatabaseStructure(TableName, Elem)
 
         End Function
 

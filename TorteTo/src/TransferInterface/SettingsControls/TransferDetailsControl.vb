@@ -38,8 +38,7 @@ Public Class TransferDetailsControl
         Next
     End Sub
     Public Function Save(ByRef Synch As SynchronizeBase) As String
-        Dim batchsize As Integer = SydaRa.Conversion.ToInteger(TxtBatchSize.Text)
-        Synch.BatchSize = batchsize
+        Synch.BatchSize = SydaRa.Conversion.ToInteger(TxtBatchSize.Text)
         If DrpServerType.SelectedItem IsNot Nothing Then
             ' The full type name is the key BindData matches on.
             Synch.ServiceType = DrpServerType.SelectedItem.GetType.FullName
