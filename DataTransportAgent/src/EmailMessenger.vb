@@ -33,9 +33,7 @@ Public Class EmailMessenger
 
             ' Addresses are separated by semicolons. Blank entries, such as one after a trailing
             ' semicolon, are skipped, and a repeated address is taken once.
-            For Each EmailAddresses As String In Synch.EmailAddresses.Split(";"c).Select(Function(A) A.Trim).Distinct
-                Dim Target As String = EmailAddresses
-                Target = Target.Trim
+            For Each Target As String In Synch.EmailAddresses.Split(";"c).Select(Function(A) A.Trim).Distinct
                 If Target <> "" Then
                     Dim Message As MailMessage = Nothing
                     If Synch.AlwaysSendSeperateEmail = False Then

@@ -82,9 +82,9 @@ Public Class GrayScaleButton
         Try
             If Not MyBase.ClientRectangle.IsEmpty Then
                 Try
-                    Dim BackColor As New SolidBrush(MyBase.BackColor)
-                    pevent.Graphics.FillRectangle(BackColor, MyBase.ClientRectangle)
-                    BackColor.Dispose()
+                    Dim BackBrush As New SolidBrush(MyBase.BackColor)
+                    pevent.Graphics.FillRectangle(BackBrush, MyBase.ClientRectangle)
+                    BackBrush.Dispose()
                 Catch
                 End Try
             End If

@@ -339,8 +339,8 @@ Partial Public Module Main
       ' configured.
       If Not ToBoolean(Settings.GetSetting(LocalSettings.Keys.SendNotificationOnError, "False")) OrElse ToText(Settings.GetSetting(LocalSettings.Keys.AdminEmail, "")) = "" Then Exit Sub
 
-      Dim EmailMessenger As New EmailManager(True)
-      If EmailMessenger.HasError Then
+      Dim Mailer As New EmailManager(True)
+      If Mailer.HasError Then
         Exit Sub
       End If
       Dim SB As New StringBuilder
@@ -364,7 +364,7 @@ Partial Public Module Main
         If Recipient <> "" Then
           Try
             Trace.WriteLine("Sending error notification to " & Recipient)
-            EmailMessenger.SendEmail(ApplicationName & " Error Notification, " & _
+            Mailer.SendEmail(ApplicationName & " Error Notification, " & _
                                    Date.Now.ToString("d MMM yyyy h:mm:ss tt"), _
                                    SB.ToString, Recipient)
             Trace.WriteLine("Notification sent at " & Date.Now.ToString("d MMM yyyy h:mm:ss tt"))

@@ -40,7 +40,7 @@ Public Class PopupForm
 
     End Sub
 
-    Private Sub TraceForm_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
+    Private Sub PopupForm_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
         Try
             Me.BtnClose.LoadGrayScaleImage()
             LblHeading.Text = Main.CurrentSkin.ShortName
@@ -241,9 +241,9 @@ Public Class PopupForm
 #Region " Drawing "
     Private Sub DrawForm()
         Try
-            Dim Diameter As Integer = 15
+            Dim Radius As Integer = 15
             ' AddArc takes the bounding square, so a 30-pixel square gives corners of radius 15.
-            Dim ArcRectangleWidth As Integer = Diameter * 2
+            Dim ArcRectangleWidth As Integer = Radius * 2
 
             Me.RegionPath = New System.Drawing.Drawing2D.GraphicsPath(System.Drawing.Drawing2D.FillMode.Winding)
 
@@ -268,11 +268,11 @@ Public Class PopupForm
         End Try
     End Sub
 
-    Private Sub TraceForm_Resize(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Resize
+    Private Sub PopupForm_Resize(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Resize
         Me.DrawForm()
     End Sub
 
-    Private Sub TraceForm_Paint(ByVal sender As Object, ByVal e As PaintEventArgs) Handles MyBase.Paint
+    Private Sub PopupForm_Paint(ByVal sender As Object, ByVal e As PaintEventArgs) Handles MyBase.Paint
         Try
             If Me.RegionPath IsNot Nothing Then
                 Using LinearBrush As New System.Drawing.Drawing2D.LinearGradientBrush(Me.ClientRectangle, Color.Gainsboro, Color.Gray, Drawing2D.LinearGradientMode.ForwardDiagonal)

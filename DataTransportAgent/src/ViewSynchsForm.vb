@@ -91,7 +91,7 @@ Public Class ViewSynchsForm
         ' Invoke has already moved the call onto the form's thread, but the update still runs only
         ' when that thread's Name is exactly "Main Thread". Under any other name every GUI update
         ' is silently dropped.
-        If ThreadName <> "Main Thread" Then Exit Sub
+        If ThreadName <> MAIN_THREAD_NAME Then Exit Sub
         SystemWorking1.Visible = SysWorking
         If SysWorking Then
             SystemWorking1.Text = ""
@@ -125,7 +125,7 @@ Public Class ViewSynchsForm
     Private Sub _UpdateSingleSynchStatus(ByVal Msg As String)
         Dim ThreadName As String = System.Threading.Thread.CurrentThread.Name
         ' Same thread-name rule as _UpdateGUI.
-        If ThreadName <> "Main Thread" Then Exit Sub
+        If ThreadName <> MAIN_THREAD_NAME Then Exit Sub
         If CurrentSkin.SimpleMode Then
             ' The header labels are visible only in the skin's simple mode (see LoadSkin) and
             ' describe a lone transport, so with more than one nothing is written.
@@ -145,7 +145,7 @@ Public Class ViewSynchsForm
     Private Sub _UpdateSingleSynchDate(ByVal D As Date)
         Dim ThreadName As String = System.Threading.Thread.CurrentThread.Name
         ' Same thread-name rule as _UpdateGUI.
-        If ThreadName <> "Main Thread" Then Exit Sub
+        If ThreadName <> MAIN_THREAD_NAME Then Exit Sub
         If CurrentSkin.SimpleMode Then
             If CurrentSynchs("_updatesynchsynchdate").Count = 1 Then
                 ' A next run already in the past clears the label. Otherwise it shows a 12-hour
@@ -284,10 +284,9 @@ Public Class ViewSynchsForm
             ' add logo after height set
             Me.PnlHeader.Controls.Add(Me.PBLogo)
 
-            ' Holds the negation of CurrentSkin.SimpleMode. Below, True means the full layout with
-            ' the transport list, edit buttons and splitter; False means the single-transport
-            ' header layout.
-            Dim SimpleMode As Boolean = Not CurrentSkin.SimpleMode
+            ' True means the full layout with the transport list, edit buttons and splitter; False
+            ' means the single-transport header layout.
+            Dim FullLayout As Boolean = Not CurrentSkin.SimpleMode
 
             Dim Margin As Integer = 10
             BtnStart.Left = Me.PBLogo.Left + Me.PBLogo.Width + Margin
@@ -305,7 +304,7 @@ Public Class ViewSynchsForm
             BtnClearSynchLog.Top = Conversion.ToInteger((Me.PnlHeader.Height - BtnClearSynchLog.Height) / 2)
 
             ' center the print and help buttons next to the settings button
-            If SimpleMode Then
+            If FullLayout Then
                 Me.BtnViewLog.Left = Me.BtnSettings.Left + Me.BtnSettings.Width + Margin
                 Me.BtnAbout.Left = Me.BtnViewLog.Left + Me.BtnViewLog.Width + Margin
                 Me.BtnSynch.Anchor = CType(AnchorStyles.Left Or AnchorStyles.Top Or AnchorStyles.Bottom, AnchorStyles)
@@ -336,17 +335,17 @@ Public Class ViewSynchsForm
             BtnStopSynchs.Anchor = Me.BtnSynch.Anchor
             BtnStopSynchs.Width = BtnSynch.Width
 
-            Me.LblNextSynch.Visible = Not SimpleMode
-            Me.LblSynchStatus.Visible = Not SimpleMode
+            Me.LblNextSynch.Visible = Not FullLayout
+            Me.LblSynchStatus.Visible = Not FullLayout
 
-            Me.LstSynchs.Visible = SimpleMode
+            Me.LstSynchs.Visible = FullLayout
 
-            BtnEdit.Visible = SimpleMode
-            BtnClearSynchLog.Visible = Not SimpleMode
+            BtnEdit.Visible = FullLayout
+            BtnClearSynchLog.Visible = Not FullLayout
 
-            BtnDelete.Visible = SimpleMode
-            BtnRunNow.Visible = SimpleMode
-            BtnNew.Visible = SimpleMode
+            BtnDelete.Visible = FullLayout
+            BtnRunNow.Visible = FullLayout
+            BtnNew.Visible = FullLayout
 
         Catch ex As Exception
             Trace.WriteLine("The skin could not be loaded (" & ex.ToString & ")", "error")
@@ -663,7 +662,7 @@ Public Class ViewSynchsForm
     ''' Opens the settings menu 10 px in from the button's lower right corner (54,54 on a 64 px
     ''' button).
     ''' </summary>
-    Private Sub BtnEdit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnSettings.Click
+    Private Sub BtnSettings_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnSettings.Click
         Me.CMSettings.Show(Me.BtnSettings, New Point(Me.BtnSettings.Width - 10, Me.BtnSettings.Height - 10))
     End Sub
 

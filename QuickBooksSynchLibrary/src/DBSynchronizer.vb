@@ -218,28 +218,28 @@ Public Class DBSynchronizer
         SQL &= " or DBSynch_WhenLastSynch is NULL"
         Try
             Using DR As IDataReader = MappingDB.GetDR(SQL)
-                Dim StatusCtr As Integer
+                Dim KeysInBatch As Integer
                 While DR.Read
                     Application.DoEvents()
-                    Dim IndivdRecordSB As New StringBuilder(" and ", 100, True)
+                    Dim RecordSB As New StringBuilder(" and ", 100, True)
                     For Each DBC1 As DBInspector.DBEntities.Column In Keys
                         Dim ColumnValue = CStr(DR(DBC1.Name))
                         Dim strKeyClause = MDB.FormatColumnName(DBC1.Name) & "=" & MDB.FormatFieldValue(ColumnValue, DBC1.SQLColumnType)
-                        IndivdRecordSB.Append(strKeyClause)
+                        RecordSB.Append(strKeyClause)
                     Next
-                    ExtraSQLWhereSB.Append("(" & IndivdRecordSB.ToString & ")")
-                    StatusCtr += 1
+                    ExtraSQLWhereSB.Append("(" & RecordSB.ToString & ")")
+                    KeysInBatch += 1
                     ' Each batch of BatchSize pending keys becomes one RowFilter over the
                     ' source. A batch that matches no source rows adds no table, so the result
                     ' may hold fewer tables than batches.
-                    If StatusCtr >= BatchSize Then
+                    If KeysInBatch >= BatchSize Then
                         Dim DT As DataTable = CopyTable(SourceDT, ExtraSQLWhereSB.ToString)
                         If DT.Rows.Count > 0 Then Results.Tables.Add(DT)
                         ExtraSQLWhereSB = New StringBuilder(" or ", 100, True)
-                        StatusCtr = 0
+                        KeysInBatch = 0
                     End If
                 End While
-                If StatusCtr > 0 Then
+                If KeysInBatch > 0 Then
                     Dim DT As DataTable = CopyTable(SourceDT, ExtraSQLWhereSB.ToString)
                     If DT.Rows.Count > 0 Then Results.Tables.Add(DT)
                 End If

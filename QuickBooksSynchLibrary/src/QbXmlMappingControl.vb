@@ -28,7 +28,7 @@ Public Class QbXmlMappingControl
       RaiseEvent DeleteMapping(Mapping)
    End Sub
 
-   Private Sub DBMappingControl_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
+   Private Sub QbXmlMappingControl_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
       Try
          ' The brush is disposed after every paint so repeated repaints do not hold on to GDI
          ' objects.

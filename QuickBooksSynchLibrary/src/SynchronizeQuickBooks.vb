@@ -216,19 +216,19 @@ Public Class SynchronizeQuickBooks
             Trace.WriteLine("Please specify the path to your QuickBooks Company File", "error")
             Exit Sub
         End If
-        Dim oQuicbBooksFileInfo As System.IO.FileInfo
+        Dim oQuickBooksFileInfo As System.IO.FileInfo
         Try
             ' The FileInfo constructor throws on a malformed path. The variable then stays Nothing
             ' and the path is reported below as missing.
-            oQuicbBooksFileInfo = New System.IO.FileInfo(PathToQuickBooksFile)
+            oQuickBooksFileInfo = New System.IO.FileInfo(PathToQuickBooksFile)
         Catch
         End Try
-        If oQuicbBooksFileInfo Is Nothing OrElse Not oQuicbBooksFileInfo.Exists Then
+        If oQuickBooksFileInfo Is Nothing OrElse Not oQuickBooksFileInfo.Exists Then
             Trace.WriteLine("The QuickBooks Company File specified at " & PathToQuickBooksFile & " does not exist", "error")
             Exit Sub
         End If
         'Check that the Company file has changed
-        If oQuicbBooksFileInfo.LastWriteTime <= WhenQuickBooksCompanyFileLastChanged Then
+        If oQuickBooksFileInfo.LastWriteTime <= WhenQuickBooksCompanyFileLastChanged Then
             ' An equal write time also counts as unchanged.
             System.Diagnostics.Trace.WriteLine("The QuickBooks company file has not changed since the last synchronization (" & WhenQuickBooksCompanyFileLastChanged.ToString("d MMM yyyy hh:mm:ss tt") & ")")
             Exit Sub
@@ -634,9 +634,9 @@ Public Class SynchronizeQuickBooks
 
             ' Reached after every mapping was attempted, including ones whose errors were traced
             ' and skipped above.
-            Dim oQuicbBooksFileInfo As New System.IO.FileInfo(PathToQuickBooksFile)
-            If oQuicbBooksFileInfo IsNot Nothing AndAlso oQuicbBooksFileInfo.Exists Then
-                WhenQuickBooksCompanyFileLastChanged = oQuicbBooksFileInfo.LastWriteTime
+            Dim oQuickBooksFileInfo As New System.IO.FileInfo(PathToQuickBooksFile)
+            If oQuickBooksFileInfo IsNot Nothing AndAlso oQuickBooksFileInfo.Exists Then
+                WhenQuickBooksCompanyFileLastChanged = oQuickBooksFileInfo.LastWriteTime
             End If
         Catch ex As Exception
             Trace.WriteLine("Transport failed: " & ex.ToString, "error")

@@ -504,7 +504,7 @@ Public Class Engine
                     'Ignore
                 End Try
 
-                Dim MatchingSql As Boolean = False
+                Dim MirrorNeeded As Boolean = False
 
                 If SourceSqlCmd IsNot Nothing Then
                     If DestinationSqlCmd IsNot Nothing Then
@@ -519,28 +519,28 @@ Public Class Engine
                             Dim SourceStmt As String = CType(SourceSqlCmd.SQL(Counter1), String)
                             Dim Found As Boolean = False
 
-                            Dim SourceStmt2 As String
-                            For Each SourceStmt2 In DestinationSqlCmd.SQL
-                                If SourceStmt = SourceStmt2 Then
+                            Dim DestinationStmt As String
+                            For Each DestinationStmt In DestinationSqlCmd.SQL
+                                If SourceStmt = DestinationStmt Then
                                     Found = True
                                     Exit For
                                 End If
                             Next
 
                             If Found = False Then
-                                MatchingSql = True
+                                MirrorNeeded = True
                                 Exit For
                             End If
 
                         Next
                     Else
-                        MatchingSql = True
+                        MirrorNeeded = True
                     End If
                 End If
 
                 ' An empty source table never produces a delete, so destination rows stay even
                 ' when the source has none.
-                If MatchingSql AndAlso SourceSqlCmd.SQL.Count > 0 Then
+                If MirrorNeeded AndAlso SourceSqlCmd.SQL.Count > 0 Then
                     'Add a delete stmt to the start of the delta
                     SourceSqlCmd.SQL.Insert(0, "delete from " & DestinationDB.GetConnection.FormatTableName(T.Name, T.Owner))
                     SourceSqlCmd.DescriptionOfCurrentObject.Append("Any data currently in this table will be deleted from the destination database")

@@ -113,15 +113,15 @@ Public Class DiskSpace
                     ' A blank DiskLetter selects every disk. Otherwise only the DeviceID equal
                     ' to it, such as "C:", is kept.
                     If Me.DiskLetter = "" Or Me.DiskLetter = DeviceID Then
-                        Dim DriveSize As Long = Convert.ToInt64(FSize)
+                        Dim FreeBytes As Long = Convert.ToInt64(FSize)
                         Dim Total As Long = Convert.ToInt64(Size)
                         Dim Percent As Integer = -1
                         If Total > 0 Then
                             ' For example, 25 GB free of 100 GB gives 100 - 25 = 75 percent
                             ' used. A zero total leaves -1, which DiskItem shows as "?".
-                            Percent = CInt((100 - ((DriveSize / Total) * 100)))
+                            Percent = CInt((100 - ((FreeBytes / Total) * 100)))
                         End If
-                        AddItemToList(DeviceID, DriveSize, Total, Percent)
+                        AddItemToList(DeviceID, FreeBytes, Total, Percent)
                     Else
                         'No comment here - just ignore the disk
                     End If
@@ -139,15 +139,15 @@ Public Class DiskSpace
                 If Me.DiskLetter = "" Or Me.DiskLetter = Left(ADisk, 2) Then
                     ' DriveInfo properties can throw for a drive that is not ready.
                     Dim DriveInfo As New System.IO.DriveInfo(ADisk)
-                    Dim DriveSize As Long = DriveInfo.TotalFreeSpace
+                    Dim FreeBytes As Long = DriveInfo.TotalFreeSpace
                     Dim Total As Long = DriveInfo.TotalSize
                     Dim Percent As Integer = -1
                     If Total > 0 Then
-                        Percent = CInt((100 - ((DriveSize / Total) * 100)))
+                        Percent = CInt((100 - ((FreeBytes / Total) * 100)))
                     Else
                         Percent = -1
                     End If
-                    AddItemToList(ADisk, DriveSize, Total, Percent)
+                    AddItemToList(ADisk, FreeBytes, Total, Percent)
                 End If
             Next
         End If
@@ -201,9 +201,9 @@ Public Class DiskSpace
         End If
     End Sub
 
-    Private Sub AddItemToList(ByVal DriveLetter As String, ByVal DriveSize As Long, ByVal Total As Long, ByVal Percent As Integer)
+    Private Sub AddItemToList(ByVal DriveLetter As String, ByVal FreeBytes As Long, ByVal Total As Long, ByVal Percent As Integer)
         Dim item As New DiskItem
-        item.FreeSpace = DriveSize
+        item.FreeSpace = FreeBytes
         item.UsedPercent = Percent
         item.Name = DriveLetter
 

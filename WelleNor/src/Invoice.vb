@@ -15,13 +15,13 @@ Public Class Invoice
         Public Discount As Double
         Public Job As String
         Public TaxCode As TaxCodes
-        Private GST As Double = 0.125
+        Private GSTRate As Double = 0.125
 
         ReadOnly Property PriceIncGST() As Double
             Get
                 ' Math.Round defaults to banker's rounding. For example, 0.99 ex GST gives
                 ' 1.11375, which rounds to 1.11.
-                Return System.Math.Round(PriceExGST * (1 + GST), 2)
+                Return System.Math.Round(PriceExGST * (1 + GSTRate), 2)
             End Get
         End Property
 
@@ -36,7 +36,7 @@ Public Class Invoice
                 ' GST is taken on the rounded line total, not per unit. For example, 3 × 0.99
                 ' gives 2.97, and GST of 0.37125 rounds to 0.37, so the total is 3.34. Three times
                 ' the rounded unit price of 1.11 would give 3.33.
-                Return System.Math.Round(TotalExGST * GST, 2)
+                Return System.Math.Round(TotalExGST * GSTRate, 2)
             End Get
         End Property
 

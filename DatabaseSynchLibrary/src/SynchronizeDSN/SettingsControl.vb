@@ -72,11 +72,11 @@ Public Class SettingsControl
         ' With no mappings only this hint is shown, since the loop below adds nothing.
         If Synch.Mappings.Count = 0 Then
             'Add a label to say "Please create new"
-            Dim MypLbl As New Label
-            MypLbl.Text = "Please click the button below to create your first mapping"
-            MypLbl.Anchor = AnchorStyles.Right Or AnchorStyles.Left Or AnchorStyles.Top
-            MypLbl.Width = PnlMappings.Width - 15
-            PnlMappings.Controls.Add(MypLbl)
+            Dim HintLabel As New Label
+            HintLabel.Text = "Please click the button below to create your first mapping"
+            HintLabel.Anchor = AnchorStyles.Right Or AnchorStyles.Left Or AnchorStyles.Top
+            HintLabel.Width = PnlMappings.Width - 15
+            PnlMappings.Controls.Add(HintLabel)
         End If
 
         Dim Top As Integer = 0

@@ -167,7 +167,7 @@ Public Class DBSynchronizer
         SQL = "select " & Fields & " from " & SourceDB.FormatTableName(TableName, "") & WhereClauseString
         Dim Cmd As System.Data.IDbCommand
         Dim DR As IDataReader
-        Dim RecordsLeft As Integer
+        Dim RecordsSynchronized As Integer
         Try
             Cmd = SourceDB.GetCmd(SQL)
             DR = Cmd.ExecuteReader
@@ -193,7 +193,7 @@ Public Class DBSynchronizer
                 System.Windows.Forms.Application.DoEvents()
 
                 'Synchronize this record
-                RecordsLeft += 1
+                RecordsSynchronized += 1
                 Try
                     Dim CRC_Current As Long = CalculateCRC(DR)
 
@@ -266,7 +266,7 @@ Public Class DBSynchronizer
                 Catch ex As Exception
                     'there was an error synchronizing this row
                     Trace.WriteLine("SQL failed: " & SQL, "error")
-                    RecordsLeft -= 1
+                    RecordsSynchronized -= 1
                     ' The row's flag may still be set, so none is left to report a deletion.
                     ResetTableToDeleted(TableName, False)
                 End Try
@@ -280,13 +280,13 @@ Public Class DBSynchronizer
         Finally
 
             Dim Msg As String
-            ' RecordsLeft counts every row that was synchronized without an error.
-            If RecordsLeft = 0 Then
+            ' RecordsSynchronized counts every row that was synchronized without an error.
+            If RecordsSynchronized = 0 Then
                 Msg = "No records were"
-            ElseIf RecordsLeft = 1 Then
+            ElseIf RecordsSynchronized = 1 Then
                 Msg = "One record was"
             Else
-                Msg = RecordsLeft & " records were"
+                Msg = RecordsSynchronized & " records were"
             End If
             Trace.WriteLine(Msg & " synchronized")
 

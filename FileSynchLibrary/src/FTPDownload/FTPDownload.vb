@@ -319,12 +319,12 @@ Public Class FTPDownload
             Exit While
           End If
         End While
-        Dim sFileIsOnDisk As Boolean = True
+        Dim DestinationFileExists As Boolean = True
         Try
           Dim dFileInfo As New FileInfo(GetDestinationPath(FilePath))
-          sFileIsOnDisk = dFileInfo.Exists
+          DestinationFileExists = dFileInfo.Exists
         Catch
-          sFileIsOnDisk = False
+          DestinationFileExists = False
         End Try
 
         Dim DBU As New DBUpdater(TABLE_NAME, "", "#", False)
@@ -337,12 +337,12 @@ Public Class FTPDownload
           strSql = DBU.InsertSQL()
         Else
           DBU.AddField(DELETED_FIELD_NAME, False)
-          Dim dblDbFileDate As Date = ToDate(DTRow.Item(REMOTE_TIMESTAMP_FIELD_NAME))
+          Dim StoredRemoteDate As Date = ToDate(DTRow.Item(REMOTE_TIMESTAMP_FIELD_NAME))
 
           ' A timestamp of EMPTY_DATE is the marker for a pending download. The row is requeued
           ' when the local copy is missing or the remote time differs from the one stored at the
           ' last download. A row that is already pending is left as it is.
-          If sFileIsOnDisk = False Or (dblDbFileDate <> EMPTY_DATE AndAlso dblDbFileDate <> sFileInfo.LastModified) Then
+          If DestinationFileExists = False Or (StoredRemoteDate <> EMPTY_DATE AndAlso StoredRemoteDate <> sFileInfo.LastModified) Then
             DBU.AddField(REMOTE_TIMESTAMP_FIELD_NAME, EMPTY_DATE, "yyyy MM d HH:mm:ss")
           End If
           DBU.WhereClause = FILENAME_FIELD_NAME & "=" & MappingDB.FormatFieldValue(FilePath, DBInspector.DBEntities.ColumnTypes.String)
@@ -412,17 +412,17 @@ Public Class FTPDownload
       Me.Status = "Transferring files (" & Percentage.ToString("0") & "%)"
       ' figure out if it exists
       Dim FilePath As String = ToText(r.Item(FILENAME_FIELD_NAME))
-      Dim FoundIndex As Boolean = False
+      Dim Found As Boolean = False
       Dim sFileInfo As FTPFileExtended = Nothing
       For Each sFileInfo In SourceFiles
         If sFileInfo.FullName.ToLower = FilePath.ToLower Then
-          FoundIndex = True
+          Found = True
           Exit For
         End If
       Next
       ' The file was listed by the last scan but is gone from the server now, so its row is
       ' dropped instead of being downloaded.
-      If Not FoundIndex Then
+      If Not Found Then
         Trace.WriteLine("The mapped file '" & FilePath & "' does not exist and will be removed from the mappings", "info")
         ' BEGIN REMOVAL
         strSql = "delete from QueuedFiles" & _

@@ -405,17 +405,17 @@ Public Class SynchronizeFiles
       End If
       Status = "Loading source files"
       Trace.WriteLine("Loading source files")
-      Dim UnsortedSourceFiles As ArrayList = GetSourceFiles()
+      Dim SourceFiles As ArrayList = GetSourceFiles()
       ' The walk below moves forward only, so this sort and the query's "order by FileName" must
       ' give the same order as the lowercase comparison at the merge. A row passed over is never
       ' revisited; its file then counts as not Located and a second row is inserted.
-      UnsortedSourceFiles.Sort(New FileInfoComparer)
+      SourceFiles.Sort(New FileInfoComparer)
       Dim SQL As String = "select * from QueuedFiles order by FileName"
 
       Dim Mappings As DataTable = MappingDB.GetDT(SQL, False)
       'Check for deleted files
       Dim DRPosition As Integer = 0, i As Integer
-      For i = 0 To UnsortedSourceFiles.Count - 1
+      For i = 0 To SourceFiles.Count - 1
         If Me.AbortRequested Then
           Trace.WriteLine("Aborting transport")
           ' On abort, files not yet reached still carry the deleted flag, so every flag is cleared
@@ -427,7 +427,7 @@ Public Class SynchronizeFiles
           End If
           Return
         End If
-        Dim Fi As IO.FileInfo = DirectCast(UnsortedSourceFiles(i), IO.FileInfo)
+        Dim Fi As IO.FileInfo = DirectCast(SourceFiles(i), IO.FileInfo)
         Dim FullDataFileName As String = Fi.FullName
         Dim Located As Boolean = False
         Dim DR As DataRow = Nothing
@@ -805,13 +805,13 @@ Public Class SynchronizeFiles
         End If
         Dim DeletedFiles As DataTable = GetDeletedFiles()
         Dim DeletedDR As DataRow, DestinationFileName As String
-        Dim Fiz As Integer = 0, Percentage As Integer
+        Dim Processed As Integer = 0, Percentage As Integer
         For Each DeletedDR In DeletedFiles.Rows
           ' Returning here still runs the Finally, which closes the database and disposes the FTP
           ' connection.
           If Me.AbortRequested Then Return
-          Fiz += 1
-          Percentage = (Fiz / DeletedFiles.Rows.Count) * 100
+          Processed += 1
+          Percentage = (Processed / DeletedFiles.Rows.Count) * 100
           Status = "Deleting files (" & Percentage.ToString("0") & "%)"
           Dim DeletedFileName As String = SydaRa.Conversion.ToText(DeletedDR(FILENAME_FIELD_NAME))
           DestinationFileName = GetDestinationPath(DeletedFileName)

@@ -179,7 +179,7 @@ Namespace CommandLine
 
                 If Me.WaitForExit Then
                     'Create a timer which sets the status when a time-out is about to take place
-                    Dim tmr As New Threading.Timer(AddressOf OnWaitForIdleProgress, Nothing, 0, 1000)
+                    Dim tmr As New Threading.Timer(AddressOf OnWaitForExitProgress, Nothing, 0, 1000)
                     ' Returns on exit or timeout. A process still running afterwards is killed
                     ' further down.
                     Me.WorkerProcess.WaitForExit(Me.ProcessTimeoutSeconds * 1000)
@@ -245,7 +245,7 @@ Namespace CommandLine
         ''' <summary>
         ''' Runs on the timer thread, not the thread inside _Transport.
         ''' </summary>
-        Private Sub OnWaitForIdleProgress(ByVal state As Object)
+        Private Sub OnWaitForExitProgress(ByVal state As Object)
             If Me.AbortRequested Then
                 Trace.WriteLine("Aborting process at user request", "info")
                 Me.WorkerProcess.Kill()

@@ -67,7 +67,7 @@ Namespace DiskSpaceMonitor
             End If
 
 
-            Dim fsoFileSystem As New Scripting.FileSystemObject, intFound As Boolean = False
+            Dim fsoFileSystem As New Scripting.FileSystemObject, Found As Boolean = False
 
             REM Find the drive specified by the user
             For Each driveThis As Scripting.Drive In fsoFileSystem.Drives
@@ -76,11 +76,11 @@ Namespace DiskSpaceMonitor
                     REM We had it
                     MBRemaining = (driveThis.FreeSpace / 1024) / 1024
                     PercentageRemaining = (driveThis.FreeSpace / driveThis.TotalSize) * 100
-                    intFound = True
+                    Found = True
                     Exit For
                 End If
             Next
-            If Not intFound Then
+            If Not Found Then
                 Trace.WriteLine("Drive '" & DriveName & "' could not be uniquely identified", "error")
                 Exit Sub
             End If

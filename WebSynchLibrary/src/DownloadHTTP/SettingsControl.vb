@@ -59,27 +59,27 @@ Public Class SettingsControl
     Private Sub BindRegexOptions()
         Dim Options As Integer() = CType([Enum].GetValues(GetType(System.Text.RegularExpressions.RegexOptions)), Integer())
         Dim I As Integer = 0
-        Dim YY As Integer = 0
-        Dim XD As Integer = 0
+        Dim NextTop As Integer = 0
+        Dim ColumnLeft As Integer = 0
         Dim CurrCheck As CheckBox
         For Each Opt As Integer In Options
             ' Skips None (zero), which would match any saved value.
             If Opt > 0 Then
                 CurrCheck = New CheckBox()
                 If I >= Options.Length / 2 Then
-                    XD = PHRegexOptions.Width / 2
-                    YY = 0
+                    ColumnLeft = PHRegexOptions.Width / 2
+                    NextTop = 0
                     I = -2
                 End If
-                CurrCheck.Left = XD
-                CurrCheck.Top = YY
+                CurrCheck.Left = ColumnLeft
+                CurrCheck.Top = NextTop
                 CurrCheck.Width = (PHRegexOptions.Width / 2) - 2
                 ' Puts a space before each capital, so "IgnoreCase" shows as " Ignore Case". Save
                 ' strips the spaces to parse the name back, so the label must stay the enum name
                 ' plus spaces.
                 CurrCheck.Text = Regex.Replace(CType(Opt, System.Text.RegularExpressions.RegexOptions).ToString(), "[A-Z]", " ${0}")
                 Me.PHRegexOptions.Controls.Add(CurrCheck)
-                YY += CurrCheck.Height
+                NextTop += CurrCheck.Height
                 ' Requires every bit of Opt to be set in the saved flags. The saved value is
                 ' rebuilt from these same checkboxes in Save.
                 If (Opt And Synch.RegexOptions) = Opt Then

@@ -70,10 +70,10 @@ Namespace RssFeed
                             channelHeaderContent = "<font size=2 color=#666666>" + RssTitle + "</font><br>" + RssDescription
                             Dim ImageMatch As Match = Regex.Match(FullHTML, "<image>(?<content>.*?)\</image>", System.Text.RegularExpressions.RegexOptions.Singleline Or System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                             If ImageMatch IsNot Nothing AndAlso ImageMatch.Success Then
-                                Dim RssHeaderMatch As String = ImageMatch.Value
-                                Dim ImageUrl As String = GetRssComponent(RssHeaderMatch, "url")
-                                Dim ImageTitle As String = GetRssComponent(RssHeaderMatch, "title")
-                                Dim ImageLink As String = GetRssComponent(RssHeaderMatch, "link")
+                                Dim ImageContent As String = ImageMatch.Value
+                                Dim ImageUrl As String = GetRssComponent(ImageContent, "url")
+                                Dim ImageTitle As String = GetRssComponent(ImageContent, "title")
+                                Dim ImageLink As String = GetRssComponent(ImageContent, "link")
                                 If ImageUrl <> "" Then
                                     channelHeaderContent &= "<br><a title=""" + ImageTitle + """ href=""" + ImageLink + """ target=_blank><img alt=""" + ImageTitle + """ src=""" + ImageUrl + """ style=""border:none""></a>"
                                 End If

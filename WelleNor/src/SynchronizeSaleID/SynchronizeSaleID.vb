@@ -27,15 +27,14 @@ Namespace SynchronizeSaleID
         End Sub
 
         Protected Overrides Sub _Transport()
-            Dim sb As SydaRa.Text.StringBuilder
-            Dim sb2 As SydaRa.Text.StringBuilder
+            Dim DuplicateInvoices As SydaRa.Text.StringBuilder
+            Dim MissingInvoices As SydaRa.Text.StringBuilder
             Dim MyobDB As SydaRa.DB.ODBCDatabase = Nothing
             Dim SqlDB As SydaRa.DB.MSSqlServer = Nothing
 
-            ' sb2 collects invoices not found in MYOB and sb collects those with duplicates.
             ' Entries are separated by new lines and reported once after all invoices are checked.
-            sb2 = New SydaRa.Text.StringBuilder(vbNewLine, 100, True)
-            sb = New SydaRa.Text.StringBuilder(vbNewLine, 100, True)
+            MissingInvoices = New SydaRa.Text.StringBuilder(vbNewLine, 100, True)
+            DuplicateInvoices = New SydaRa.Text.StringBuilder(vbNewLine, 100, True)
 
             Status = "Opening database connections"
 
@@ -156,8 +155,8 @@ Namespace SynchronizeSaleID
                                 MyobDB.OpenConnection()
 
                                 'First, check whether the invoice exists in MYOB
-                                Dim ivn As String = Inv.InvoiceNumber
-                                Dim desc As String = Inv.Memo
+                                Dim InvNo As String = Inv.InvoiceNumber
+                                Dim InvMemo As String = Inv.Memo
                                 ' Formats as a two-digit day, the current culture's abbreviated
                                 ' month name and a four-digit year. The same string is used in the
                                 ' query and in the report lines, so reported dates match what was
@@ -171,23 +170,22 @@ Namespace SynchronizeSaleID
 
                                 Trace.WriteLine(sql)
                                 Dim cmdFind As New Odbc.OdbcCommand(sql, MyobDB.DBConn)
-                                cmdFind.Parameters.AddWithValue("@InvoiceNumber", ivn)
-                                cmdFind.Parameters.AddWithValue("@Memo", desc)
+                                cmdFind.Parameters.AddWithValue("@InvoiceNumber", InvNo)
+                                cmdFind.Parameters.AddWithValue("@Memo", InvMemo)
                                 Dim dtFind As New DataTable
                                 Dim daFind As New Odbc.OdbcDataAdapter(cmdFind)
                                 daFind.Fill(dtFind)
 
-                                ' Only an exact single match is accepted. Zero matches go to the
-                                ' missing list (sb2), several go to the duplicates list (sb), and
-                                ' both leave the invoice unmarked so it stays pending for the next
-                                ' run.
+                                ' Only an exact single match is accepted. Zero matches go to
+                                ' MissingInvoices, several go to DuplicateInvoices, and both leave
+                                ' the invoice unmarked so it stays pending for the next run.
                                 If dtFind.Rows.Count = 0 Then
                                     'Record could not be found
-                                    sb2.Append(" - Invoice #" & ivn & ", Memo/Claim #" & desc & ", Invoice Date " & DateValue)
+                                    MissingInvoices.Append(" - Invoice #" & InvNo & ", Memo/Claim #" & InvMemo & ", Invoice Date " & DateValue)
                                     SkipUpdate = True
                                 ElseIf dtFind.Rows.Count > 1 Then
                                     'More than a single row exists!
-                                    sb.Append(" - Invoice #" & ivn & ", Memo/Claim #" & desc & ", Invoice Date " & DateValue & " (" & dtFind.Rows.Count & " duplicates)")
+                                    DuplicateInvoices.Append(" - Invoice #" & InvNo & ", Memo/Claim #" & InvMemo & ", Invoice Date " & DateValue & " (" & dtFind.Rows.Count & " duplicates)")
                                     SkipUpdate = True
                                 Else
                                     NewMYOBSaleID = SydaRa.Conversion.ToInteger(dtFind.Rows(0)("SaleID"))
@@ -228,8 +226,8 @@ Namespace SynchronizeSaleID
                         ' Duplicates are always logged as errors.
                         Dim errSeverity As String = SydaRa.Conversion.ToText(IIf(TreatMissingInvoicesAsError, "error", ""))
 
-                        If sb2.Length > 0 Then Trace.WriteLine("The following invoices have been exported but could not be verified in MYOB:" & vbNewLine & sb2.ToString() & vbNewLine & "To resolve this error you must a) try to find the invoice in MYOB and work out why its values do not correspond to the expected values above; b) if you cannot find the invoice in MYOB, you need to export it again by opening up the invoice in the BRITEVIA Client Management Database and UNCHECKING the Exported box.", errSeverity)
-                        If sb.Length > 0 Then Trace.WriteLine("The following invoices appear to have duplicates in MYOB: " & vbNewLine & sb.ToString() & vbNewLine & "Please find and modify the invoices in MYOB to ensure that there is a single unique invoice number for each.", "error")
+                        If MissingInvoices.Length > 0 Then Trace.WriteLine("The following invoices have been exported but could not be verified in MYOB:" & vbNewLine & MissingInvoices.ToString() & vbNewLine & "To resolve this error you must a) try to find the invoice in MYOB and work out why its values do not correspond to the expected values above; b) if you cannot find the invoice in MYOB, you need to export it again by opening up the invoice in the BRITEVIA Client Management Database and UNCHECKING the Exported box.", errSeverity)
+                        If DuplicateInvoices.Length > 0 Then Trace.WriteLine("The following invoices appear to have duplicates in MYOB: " & vbNewLine & DuplicateInvoices.ToString() & vbNewLine & "Please find and modify the invoices in MYOB to ensure that there is a single unique invoice number for each.", "error")
 
                     Catch ex As Exception
                         Trace.WriteLine("An unknown exception has arisen: " & ex.ToString(), "error")

@@ -35,19 +35,19 @@ Namespace TransferInterface.ServiceTypes
 				W.QueryString.Add("id", UserID)
 				W.QueryString.Add("ROW_UPLOADTYPE", Table.Tables(0).TableName)
 				Dim R As System.Data.DataRow
-				Dim ColNum, I As Integer
+				Dim RowNum, I As Integer
 				Dim ColName As String
 				Dim Value As String
 				Dim RowName As String
-				For ColNum = 0 To Table.Tables(0).Rows.Count - 1
-					R = Table.Tables(0).Rows(ColNum)
+				For RowNum = 0 To Table.Tables(0).Rows.Count - 1
+					R = Table.Tables(0).Rows(RowNum)
 					' Each row gets a StartRow_n marker, then one key per column. For example, row
 					' 0 with column Name gives "row_0_Name".
-					W.QueryString.Add("StartRow_" & ColNum, CStr(ColNum))
+					W.QueryString.Add("StartRow_" & RowNum, CStr(RowNum))
 					For I = 0 To Table.Tables(0).Columns.Count - 1
 						ColName = Table.Tables(0).Columns(I).ColumnName
 						Value = SydaRa.Conversion.ToText(R(I))
-						RowName = "row_" & ColNum & "_" & ColName
+						RowName = "row_" & RowNum & "_" & ColName
 						W.QueryString.Add(RowName, Value)
 					Next
 				Next

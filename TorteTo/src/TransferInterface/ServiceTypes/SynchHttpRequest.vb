@@ -68,20 +68,20 @@ Namespace TransferInterface.ServiceTypes
                 W.Headers.Add("id", UserID)
                 W.Headers.Add("ROW_UPLOADTYPE", Table.Tables(0).TableName)
                 Dim R As System.Data.DataRow
-                Dim ColNum, I As Integer
+                Dim RowNum, I As Integer
                 Dim ColName As String
                 Dim Value As String
                 Dim RowName As String
-                For ColNum = 0 To Table.Tables(0).Rows.Count - 1
-                    R = Table.Tables(0).Rows(ColNum)
+                For RowNum = 0 To Table.Tables(0).Rows.Count - 1
+                    R = Table.Tables(0).Rows(RowNum)
                     ' The row index prefix keeps header names distinct across rows, e.g.
                     ' "row_2_Price". A column name with characters not allowed in a header name
                     ' makes Headers.Add throw, reported below.
-                    W.Headers.Add("StartRow_" & ColNum, ColNum.ToString)
+                    W.Headers.Add("StartRow_" & RowNum, RowNum.ToString)
                     For I = 0 To Table.Tables(0).Columns.Count - 1
                         ColName = Table.Tables(0).Columns(I).ColumnName
                         Value = SydaRa.Conversion.ToText(R(I))
-                        RowName = "row_" & ColNum & "_" & ColName
+                        RowName = "row_" & RowNum & "_" & ColName
                         W.Headers.Add(RowName, Value)
                     Next
                 Next

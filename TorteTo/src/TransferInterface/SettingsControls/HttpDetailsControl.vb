@@ -31,7 +31,7 @@ Namespace TransferInterface.SettingsControls
             ' Objects without IHttpSynchServerUser are left unchanged by this panel.
             If Synch.GetType.GetInterface(GetType(IHttpSynchServerUser).ToString) Is Nothing Then Exit Sub
             Dim strWarning As SydaRa.Text.StringBuilder = New SydaRa.Text.StringBuilder(vbCrLf, 100, True)
-            Dim str As String = Trim(TxtURL.Text)
+            Dim strURL As String = Trim(TxtURL.Text)
             Dim strUserID As String = Trim(Me.TxtWSUser.Text)
             Dim strPassword As String
 
@@ -41,7 +41,7 @@ Namespace TransferInterface.SettingsControls
 
                 ' URL and user ID are stored trimmed and lower-cased; the password is trimmed but
                 ' keeps its case.
-                .WebServiceURL = str.ToLower
+                .WebServiceURL = strURL.ToLower
                 .WebServiceUserID = strUserID.ToLower
                 .WebServicePassword = strPassword
 
