@@ -40,7 +40,7 @@ Public Class AboutForm
             Me.LstModules.ColumnTypes.Item(1) = SydaRa.Forms.Controls.ListView.ColumnType.Date
             Me.LstModules.ColumnTypes.Item(2) = SydaRa.Forms.Controls.ListView.ColumnType.Numeric
 
-            Me.LblVersion.Text = Application.ProductVersion.ToString
+            Me.LblVersion.Text = Application.ProductVersion
 
             ' Set the defaults
             Dim Skin As Skin = Main.CurrentSkin

@@ -663,7 +663,7 @@ Partial Public Module Main
     Dim FU As CheckForUpdatesForm
     Try
       FU = New CheckForUpdatesForm("data transport agent", _
-                                   Windows.Forms.Application.ProductVersion.ToString)
+                                   Windows.Forms.Application.ProductVersion)
       AddHandler FU.UpdatesChecked, AddressOf OnUpdatesChecked
       FU.ShowDialog()
     Catch ex As Exception

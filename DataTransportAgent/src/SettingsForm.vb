@@ -106,7 +106,7 @@ Public Class SettingsForm
         Me.MaximumSize = Me.Size
         Me.MinimumSize = Me.Size
 
-        Me.CtlSynchSettings.Anchor = CType(AnchorStyles.Top Or AnchorStyles.Bottom Or AnchorStyles.Left Or AnchorStyles.Right, AnchorStyles)
+        Me.CtlSynchSettings.Anchor = AnchorStyles.Top Or AnchorStyles.Bottom Or AnchorStyles.Left Or AnchorStyles.Right
 
         ' If there is only one tab, convert it to a simpler structure
         If Me.CtlSynchSettings.Controls.Count = 1 AndAlso Me.CtlSynchSettings.Controls(0).GetType Is GetType(Crownwood.Magic.Controls.TabControl) Then

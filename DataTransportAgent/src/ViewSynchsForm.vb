@@ -307,7 +307,7 @@ Public Class ViewSynchsForm
             If FullLayout Then
                 Me.BtnViewLog.Left = Me.BtnSettings.Left + Me.BtnSettings.Width + Margin
                 Me.BtnAbout.Left = Me.BtnViewLog.Left + Me.BtnViewLog.Width + Margin
-                Me.BtnSynch.Anchor = CType(AnchorStyles.Left Or AnchorStyles.Top Or AnchorStyles.Bottom, AnchorStyles)
+                Me.BtnSynch.Anchor = AnchorStyles.Left Or AnchorStyles.Top Or AnchorStyles.Bottom
                 ' Leaves the same gap on both sides of BtnSynch as its left offset: 128 - 4 - 4 =
                 ' 120 in the designer layout.
                 BtnSynch.Width = Me.LstSynchs.Left - BtnSynch.Left - BtnSynch.Left
@@ -320,7 +320,7 @@ Public Class ViewSynchsForm
                 Me.BtnViewLog.Left = Me.BtnClearSynchLog.Left + Me.BtnClearSynchLog.Width + Margin
                 Me.BtnAbout.Left = Me.BtnViewLog.Left + Me.BtnViewLog.Width + Margin
 
-                Me.BtnSynch.Anchor = CType(AnchorStyles.Left Or AnchorStyles.Top Or AnchorStyles.Bottom Or AnchorStyles.Right, AnchorStyles)
+                Me.BtnSynch.Anchor = AnchorStyles.Left Or AnchorStyles.Top Or AnchorStyles.Bottom Or AnchorStyles.Right
                 ' In the single-transport layout the start button spans to BtnEdit's right edge:
                 ' 700 + 84 - 4 = 780.
                 BtnSynch.Width = Me.BtnEdit.Left + Me.BtnEdit.Width - BtnSynch.Left

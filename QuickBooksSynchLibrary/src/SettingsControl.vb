@@ -126,7 +126,7 @@ Public Class SettingsControl
 			AddHandler Con.EditMapping, AddressOf OnEditMapping
 			AddHandler Con.DeleteMapping, AddressOf OnDeleteMapping
 
-			Con.Anchor = CType(AnchorStyles.Left Or AnchorStyles.Top Or AnchorStyles.Right, System.Windows.Forms.AnchorStyles)
+			Con.Anchor = AnchorStyles.Left Or AnchorStyles.Top Or AnchorStyles.Right
 
 			Con.Width = PnlMappings.Width - 15
 			Con.Top = Y
