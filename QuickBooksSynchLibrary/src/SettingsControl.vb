@@ -96,14 +96,11 @@ Public Class SettingsControl
 
 	Private Sub BindMappings()
 
-		Dim OldControls(PnlMappings.Controls.Count - 1) As System.Windows.Forms.Control
-		PnlMappings.Controls.CopyTo(OldControls, 0)
+		For i As Integer = PnlMappings.Controls.Count - 1 To 0 Step -1
+			PnlMappings.Controls(i).Dispose()
+		Next
 
 		PnlMappings.Controls.Clear()
-
-		For Each OldControl As System.Windows.Forms.Control In OldControls
-			OldControl.Dispose()
-		Next
 
 		' When there are no mappings, only this hint is shown, because the loop below adds
 		' nothing.

@@ -34,12 +34,10 @@ Public Class SettingsControl
     End Sub
     Private Sub BindMappings()
         ' The panel is rebuilt from scratch on every change.
-        Dim OldControls(Me.PnlMappings.Controls.Count - 1) As Control
-        Me.PnlMappings.Controls.CopyTo(OldControls, 0)
-        Me.PnlMappings.Controls.Clear()
-        For Each OldControl As Control In OldControls
-            OldControl.Dispose()
+        For i As Integer = Me.PnlMappings.Controls.Count - 1 To 0 Step -1
+            Me.PnlMappings.Controls(i).Dispose()
         Next
+        Me.PnlMappings.Controls.Clear()
         ' With no mappings, only the hint label is shown because the loop adds nothing.
         If synch.Mappings.Count = 0 Then
             Dim Lbl As New Label()
