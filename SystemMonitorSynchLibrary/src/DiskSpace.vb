@@ -94,7 +94,8 @@ Public Class DiskSpace
 
         'Code for using WMI
         If Me.UseWMI Then
-            Dim qOS As New ObjectQuery("SELECT * FROM Win32_LogicalDisk")
+            ' Only fixed disks (DriveType 3) are asked for, as the description promises.
+            Dim qOS As New ObjectQuery("SELECT * FROM Win32_LogicalDisk WHERE DriveType = 3")
             Dim Query As New ManagementObjectSearcher(qOS)
             Dim res As ManagementBaseObject
             For Each res In Query.Get
@@ -136,8 +137,9 @@ Public Class DiskSpace
 
                 ' Drive roots look like "C:\", so their first two characters are compared with
                 ' the normalised letter.
-                If Me.DiskLetter = "" Or Me.DiskLetter = Left(ADisk, 2) Then
-                    ' DriveInfo properties can throw for a drive that is not ready.
+                ' A drive that is not ready, such as an empty optical drive, is passed over, as
+                ' reading its space throws.
+                If (Me.DiskLetter = "" Or Me.DiskLetter = Left(ADisk, 2)) AndAlso New System.IO.DriveInfo(ADisk).IsReady Then
                     Dim DriveInfo As New System.IO.DriveInfo(ADisk)
                     Dim FreeBytes As Long = DriveInfo.TotalFreeSpace
                     Dim Total As Long = DriveInfo.TotalSize

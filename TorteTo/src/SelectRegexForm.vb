@@ -91,8 +91,9 @@ Public Class SelectRegexForm
             MsgBox("Please select the item to edit, or click the New button to create a new regular expression for this library", , "RegEx Library")
             Exit Sub
         End If
-        ' The selected item is already loaded by the selection change, so Edit only needs to show
-        ' the panel.
+        ' New may have loaded a blank item since the selection last changed, so the selected item is
+        ' loaded again before the panel shows.
+        LoadRegExForEdit(CType(DrpExpressions.SelectedItem, RegexLibraryItem))
         PHCreate.BringToFront()
     End Sub
 

@@ -260,6 +260,18 @@ Public Class FileTransportTests
         S.SynchronizeAndUpdate()
         Assert.False(File.Exists(Path.Combine(Dest, "sub", "b.txt")))
         Assert.True(File.Exists(Path.Combine(Dest, "a.txt")))
+
+        ' Overwrite if newer keeps a local copy newer than the server's file and fetches an older one.
+        S.OverwriteType = FTPDownload.FTPDownload.OverwriteTypes.Overwrite_if_newer
+        Write("a.txt", "local", Dest)
+        Write("a.txt", "a2", Remote)
+        File.SetLastWriteTime(Path.Combine(Remote, "a.txt"), Date.Now.AddHours(-1))
+        Write(Path.Combine("sub", "deeper", "c.txt"), "c2", Remote)
+        File.SetLastWriteTime(Path.Combine(Remote, "sub", "deeper", "c.txt"), Date.Now.AddHours(-1))
+        File.SetLastWriteTime(Path.Combine(Dest, "sub", "deeper", "c.txt"), Date.Now.AddHours(-2))
+        S.SynchronizeAndUpdate()
+        Assert.Equal("local", File.ReadAllText(Path.Combine(Dest, "a.txt")))
+        Assert.Equal("c2", File.ReadAllText(Path.Combine(Dest, "sub", "deeper", "c.txt")))
     End Sub
 
     <Fact>
@@ -326,6 +338,11 @@ Public Class FileTransportTests
                 Assert.Equal({"report_\d{4}_\d{2}\.csv$", "\.txt$"}, Made.Select(Function(R) R.Expression).ToArray)
                 Drp.SelectedItem = Made(0)
                 Assert.Equal("report_\d{4}_\d{2}\.csv$", Picked.Expression)
+                Assert.Equal("report_\d{4}_\d{2}\.csv$", Find(Of TextBox)(F, "TxtExpression").Text)
+                ' New, then Cancel, leaves the selection as it was, and Edit shows it again.
+                Click(F, "BtnNew")
+                Click(F, "BtnCancel")
+                Click(F, "BtnEdit")
                 Assert.Equal("report_\d{4}_\d{2}\.csv$", Find(Of TextBox)(F, "TxtExpression").Text)
             Finally
                 For Each R As RegexLibraryItem In Drp.Items.Cast(Of RegexLibraryItem).Where(Function(X) X.Description.EndsWith(Id)).ToList

@@ -99,9 +99,11 @@ Public Class FileAssociation
   Public Sub SetDefaultIcon(ByVal Icon As String)
     Dim key As RegistryKey
     ' The file type key must already exist, for example from SetDescription, or this key is
-    ' Nothing and SetValue fails.
+    ' Nothing and the next line fails.
     key = Microsoft.Win32.Registry.ClassesRoot.OpenSubKey(FileType, True)
-    key.SetValue("DefaultIcon", Icon)
+    ' The shell reads the icon from the default value of the DefaultIcon subkey.
+    key = GetSubKey(key, "DefaultIcon")
+    key.SetValue("", Icon)
   End Sub
 
 End Class

@@ -446,6 +446,13 @@ Public Class FTPDownload
         ' See if it needs to be copied
         Dim CopyFile As Boolean = True
         Dim FileChanged As Boolean = False
+        ' Overwrite if newer keeps a local copy that is newer than the server's file, once the
+        ' server's time is put into this computer's time.
+        If OverwriteType = OverwriteTypes.Overwrite_if_newer AndAlso dFileInfo.Exists Then
+          If Not HasCalculatedFTPServerTimeOffset Then CalculateFTPServerDateTimeOffset()
+          CopyFile = FileStamp.AddSeconds(-FTPServerSecondsAheadOfThisComputer) > dFileInfo.LastWriteTime
+          If Not CopyFile Then Trace.WriteLine(sFileInfo.FullName & " will not be downloaded as there is a newer version at the destination", "info")
+        End If
 
         If CopyFile Then
           Trace.WriteLine("Downloading " & sFileInfo.FullName)
@@ -457,9 +464,9 @@ Public Class FTPDownload
             Trace.WriteLine(ex.Message, "error")
           End Try
         End If
-        ' The remote timestamp is written only after a successful download. A failed file keeps
-        ' EMPTY_DATE and is tried again on the next transport.
-        If FileChanged Then
+        ' The remote timestamp is written after a successful download, or when a newer local copy
+        ' is kept. A failed file keeps EMPTY_DATE and is tried again on the next transport.
+        If FileChanged Or Not CopyFile Then
           Dim DBU As New DBUpdater(TABLE_NAME, "", "#", False)
           DBU.AddField(REMOTE_TIMESTAMP_FIELD_NAME, FileStamp, "yyyy MM d HH:mm:ss")
           DBU.WhereClause = FILENAME_FIELD_NAME & "=" & MappingDB.FormatFieldValue(ToText(r.Item(FILENAME_FIELD_NAME)), DBInspector.DBEntities.ColumnTypes.String)

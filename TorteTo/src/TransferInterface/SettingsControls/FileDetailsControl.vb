@@ -44,6 +44,8 @@ Namespace TransferInterface.SettingsControls
 					End If
 
 				End With
+				' The callers show the message and report the settings as not processed.
+				If ErrorMessage.Length > 0 Then Throw New Exception(ErrorMessage.ToString)
 			End If
 
 		End Sub
