@@ -139,8 +139,8 @@ Public Class DiskSpace
                 ' the normalised letter.
                 ' A drive that is not ready, such as an empty optical drive, is passed over, as
                 ' reading its space throws.
-                If (Me.DiskLetter = "" Or Me.DiskLetter = Left(ADisk, 2)) AndAlso New System.IO.DriveInfo(ADisk).IsReady Then
-                    Dim DriveInfo As New System.IO.DriveInfo(ADisk)
+                Dim DriveInfo As New System.IO.DriveInfo(ADisk)
+                If (Me.DiskLetter = "" Or Me.DiskLetter = Left(ADisk, 2)) AndAlso DriveInfo.IsReady Then
                     Dim FreeBytes As Long = DriveInfo.TotalFreeSpace
                     Dim Total As Long = DriveInfo.TotalSize
                     Dim Percent As Integer = -1
